@@ -800,6 +800,107 @@ Public Class HairpinFile
 
             End Sub
 
+            ''' <summary>
+            ''' Fills StatFoldStr and StatSeqStr, then PerGC and PercPaired. For single-branch
+            ''' structures with bulges it also fills the bulge class counts. ParentHP and
+            ''' ParentHP.StatSettings must be set first, because SizeLimMode, SizeLim and NormLen
+            ''' are read through them.
+            ''' </summary>
+            Sub SetStats(Optional ByVal OverrideStatFoldstr As String = "")
+                'The point of routine is to account the PerGC, Size, PercPairedRegions (PercPaired = Paired Nt/UnpairedNt (2) Nt
+                'Include GC in the central cross as part of the left arm
+                'Create a temporary object to work with
+                Dim TmpHP As New Hairpin
+                If OverrideStatFoldstr <> "" Then
+                    'Was a new statistics foldstring given?
+                    TmpHP.FoldString = OverrideStatFoldstr
+                Else
+                    TmpHP.FoldString = ParentHP.FoldString
+                End If
+                TmpHP.Sequence = ParentHP.Sequence
+                ' A multi-branch string is replaced by the parent's masked fold string. Masking
+                ' keeps the length, so positions still match the sequence.
+                If TmpHP.FoldStrIsAbs = False Then
+                    'Returns the absolute Fold String with the outermost regions outside the outtermost hairpins masked
+                    TmpHP.FoldString = ParentHP.GetAbsFoldStr(0, 0, 0, False)
+                End If
+                ' A SizeLimMode of 0 turns sizing off. Values 1 to 4 select SizeFoldStr modes 0 to
+                ' 3, hence the -1. Untrimmed sizing masks with dots, so the length stays equal to
+                ' the sequence.
+                If SizeLimMode > 0 And SizeLim > 0 Then
+                    'If size limit mode is > 0 then apply absolute trimfoldstr, if not... there is no need to use it, because it should already be absolute.
+                    TmpHP.FoldString = TmpHP.SizeFoldStr(SizeLim, 0, 0, SizeLimMode - 1, False)
+                End If
+                StatFoldStr = TmpHP.FoldString
+                StatSeqStr = TmpHP.Sequence
+
+                'Supresses the masked regions by only including nucleotides that have no dot in the fold string
+                'Start by setting the PerGC as an absolute value
+                'Total GC / (LArmSize+TLoopSize)+RargSize
+                Dim tmpStrGC As String = UCase(RNAtoDNA(TmpHP.Sequence(False).Replace(">", "").Replace("<", "")))
+                'GC in paired regions = (G) % Paired. Size of arms in regards to the size of the molecule... what percentage do the arms constitute
+                Dim tmpStrGCAT As String = tmpStrGC.Replace("A", "").Replace("T", "")
+                ' After '<' and '>' are dropped, every character other than A and T counts toward
+                ' the GC numerator. The fraction is rounded to two places before scaling, so 11 of
+                ' 20 gives 0.55, stored as 55. An empty sequence gives 0 / 0, so PerGC becomes NaN
+                ' rather than raising.
+                PerGC = Math.Round((Len(tmpStrGCAT) / Len(tmpStrGC)), 2) * 100
+
+                'Set Hairpin PercPaired...
+                'The percentage of paired Nt in relation to the unpaired nt in the hairpin group...
+                Dim tmpStr = Mid(TmpHP.FoldString, TmpHP.IntStart, TmpHP.ApexOpenPos - TmpHP.IntStart + 1) & Mid(TmpHP.FoldString, TmpHP.ApexClosePos, TmpHP.IntEnd - TmpHP.ApexClosePos + 1)
+                ' Counts only the two arms, IntStart through ApexOpenPos and ApexClosePos through
+                ' IntEnd. The apex loop and any outer dots are left out. A left arm of 4 with one
+                ' dot and a right arm of 3 give 6 / 7, which rounds to 0.86 and is stored as 86.
+                PercPaired = Math.Round(Len(tmpStr.Replace(".", "")) / Len(tmpStr), 2) * 100
+                'Used for filtering purposes...
+                If TmpHP.FoldStrIsAbs = False OrElse IsNothing(ParentHP.Bulges) = True Then
+                    'If no bulges or not a symetric hairpin structure then set the statistics to null...
+                    BulgeStats = Nothing
+                    BulgeMaxDiff = 0
+                    BulgeMaxSize = 0
+                Else
+                    ' Each bulge is weighted by NormLen / StemSize of the statistics string. A
+                    ' NormLen of 0 keeps the weight at 1.
+                    Dim tmpNormModifier As Double = 1
+                    If IsNothing(NormLen) = False AndAlso NormLen <> 0 Then
+                        '(Absolute Length/Stem Size)...
+                        tmpNormModifier = NormLen / TmpHP.StemSize
+                    End If
+                    Dim tmpX1 As Integer = 0
+                    Dim tmpX2 As Integer = 0
+                    ' Bulges come from the parent's full fold string, not from StatFoldStr, so
+                    ' sizing by SizeLim does not drop any here.
+                    For Each cBulge As Hairpin.Bulge In ParentHP.Bulges
+                        CompVals(cBulge.SizeDiff, tmpX1, 1, Nothing)
+                        CompVals(cBulge.SizeT, tmpX2, 1, Nothing)
+                    Next cBulge
+                    ' These must be assigned before ResizeStats and BStats_GetIndex run, because
+                    ' both read them.
+                    BulgeMaxDiff = tmpX1
+                    BulgeMaxSize = tmpX2
+                    'When processing, we had to use LineList as the first variable
+                    'When processing this line, we do it by hairpin not by size
+                    'Manage size of Bulge 
+                    '(Size of Structure) 
+                    ResizeStats()
+                    ' Each bulge adds Math.Round(modifier) to its slot, and Math.Round rounds
+                    ' halves to even. NormLen 60 over StemSize 40 gives 1.5, counted as 2. Over 80
+                    ' it gives 0.75, counted as 1. Over 120 it gives 0.5, counted as 0. Slots are
+                    ' 1-based, hence tXIndex - 1.
+                    Dim tXIndex As Integer
+                    For Each cBulge As Hairpin.Bulge In ParentHP.Bulges
+                        'Length would be the size of the max bulge size minus the local level size... minus the local level diff size, divided by two
+                        tXIndex = BStats_GetIndex(cBulge.SizeDiff, cBulge.SizeT)
+                        'Decided to use modifier when calculating
+                        '1 - 200 = 0 count 
+                        '201 - 400 = 0.5 count
+                        '401 - 600 = 1 count
+                        'Normalized values have integers in base 200
+                        BulgeStats(tXIndex - 1) += Math.Round(tmpNormModifier * 1, 0)
+                    Next cBulge
+                End If
+            End Sub
             Public Function StatHP_Start() As Integer
                 Return InStr(StatFoldStr, "(")
             End Function
@@ -1459,6 +1560,224 @@ GetOut:
             ApexClose = InStrRev(FoldString, "(", InStr(FoldString, ")"))
             If InStr(ApexClose + 1, FoldString, "(") > 0 Then Return False 'HAS INNER LOOP 
             Return True
+        End Function
+        'Obtains a fold string where sequences located outside the asc/des hairpin regions are masked with . 
+        Overridable Function GetAbsFoldStr(Optional ByVal MaxLen As Integer = 0, Optional ByVal StartPos As Integer = 0, Optional ByVal EndPos As Integer = 0, Optional ByVal TrimFoldStr As Boolean = False, Optional ByVal SetMyFoldStr As Boolean = False)
+            'The setmyfoldstr creates a new foldstring in the original one...
+            Dim NewHP As Hairpin = Me.MemberwiseClone
+            ' The working copy comes from MemberwiseClone. Assigning to its FoldString leaves this
+            ' hairpin's string unchanged, but the MIRs array and its MIR objects are shared.
+            ' Returns the masked or trimmed fold string, or Nothing when no hairpin fits the MIRs
+            ' or the apex alone exceeds MaxLen.
+            Dim MirFoundInLocation As Boolean
+            ' StartPos and EndPos only mask with '.', so the length is kept.
+            If StartPos <> 0 Then
+                'Mask from StartPos - EndPos
+                Mid(NewHP.FoldString, 1, StartPos - 1) = Replace(Mid(NewHP.FoldString, 1, StartPos - 1), "(", ".")
+                Mid(NewHP.FoldString, 1, StartPos - 1) = Replace(Mid(NewHP.FoldString, 1, StartPos - 1), ")", ".")
+            End If
+            If EndPos <> 0 Then
+                'Mask from StartPos to EndPos
+                Mid(NewHP.FoldString, EndPos + 1, Len(NewHP.FoldString) - EndPos) = Replace(Mid(NewHP.FoldString, EndPos + 1, Len(NewHP.FoldString) - EndPos), "(", ".")
+                Mid(NewHP.FoldString, EndPos + 1, Len(NewHP.FoldString) - EndPos) = Replace(Mid(NewHP.FoldString, EndPos + 1, Len(NewHP.FoldString) - EndPos), ")", ".")
+            End If
+            ' Same test as FoldStrIsAbs, run on the masked copy. A '(' after the apex-opening
+            ' bracket means there is more than one branch.
+            If InStr(InStrRev(NewHP.FoldString, "(", InStr(NewHP.FoldString, ")")) + 1, NewHP.FoldString, "(") > 0 Then
+                Dim TmpHP As New AnalyzeStructure
+                TmpHP.FoldString = Me.FoldString
+                TmpHP.AnalyzeMe()
+                If IsNothing(TmpHP.Hairpins) = False Then
+                    'Mask all adjacent to the only region as there is only one hairpin region and select the main values from the other hairpin containing it.
+                    'Remask all intervals and start by the closest to the region that has the 
+                    'hairpin region contains any constitutting MIr. Find that by masking all regions that contain the MIR and verifying whether the hairpin region...
+                    'For this process the mir start pos must be available... if the mir data is not available, we will mask everything...
+                    Dim ApexOpenN
+                    Dim ApexCloseN
+                    Dim MinPos As Integer
+                    Dim MaxPos As Integer
+                    Dim StartTestN
+                    Dim EndTestN
+                    Dim TmpHPOri = Nothing
+                    Dim TmpHOSize() As Integer
+                    Dim TmpHPInd() As Integer
+                    Dim TmpParHPs() As Integer
+                    ' When only one hairpin is found, nothing more is masked here.
+                    If UBound(TmpHP.Hairpins) > 0 Then
+                        'Iterate changing arrays to set the smallest hairpign size
+                        ReDim TmpHOSize(UBound(TmpHP.Hairpins))
+                        ReDim TmpHPInd(UBound(TmpHP.Hairpins))
+                        For nHP As Integer = 0 To UBound(TmpHP.Hairpins)
+                            TmpHOSize(nHP) = TmpHP.Hairpins(nHP).Size
+                            TmpHPInd(nHP) = nHP
+                        Next nHP
+                        ' Sorts the indexes by hairpin size, smallest first.
+                        Array.Sort(TmpHOSize, TmpHPInd)
+                        'Now start with the smallest hairpin for determination
+                        If IsNothing(MIRs) = True Then
+                            'If no mir is available then chose the largest hairpin as the one to use... we do not have a mir to shortlist
+                            Array.Reverse(TmpHPInd)
+                            ' Without MIRs the largest hairpin is chosen.
+                            TmpHPOri = TmpHPInd(0)
+                        Else
+                            'Verify whether the regions can fit the mirs... if they cannot, we cannot mask any regions... 
+                            'If the mir and affected hairpin structure matches then mask everything except that mir... 
+                            'Need a list of MIRS
+                            For Each cMir As MIR In MIRs
+                                CompVals(cMir.StartPos, MinPos, 3, 0)
+                                CompVals(cMir.EndPos, MaxPos, 1, 0)
+                            Next cMir
+                            MirFoundInLocation = True
+                            ' Picks the first, and so smallest, hairpin whose CalcOverlap with
+                            ' every MIR is not 0.
+                            For nHP As Integer = 0 To UBound(TmpHPInd)
+                                MirFoundInLocation = True
+                                For Each cMir As MIR In MIRs
+                                    If CalcOverlap(TmpHP.Hairpins(TmpHPInd(nHP)).StartPos, TmpHP.Hairpins(TmpHPInd(nHP)).EndPos, cMir.StartPos, cMir.EndPos) = 0 Then
+                                        MirFoundInLocation = False
+                                        Exit For
+                                    End If
+                                Next cMir
+                                If MirFoundInLocation = True Then
+                                    TmpHPOri = TmpHPInd(nHP)
+                                    Exit For
+                                End If
+                            Next nHP
+                            'The mir region is contained by the hairpin selected from the list... however
+                            'there may be another hairpin containing that hairpin selected from the list... we have to disregard that situation
+                            'Therefore we will see if a larger, chronologically acceptable hairpin structure also contains the region...
+                            'For that if conditions such as start positions being equal of larger and being higher/lower according to the list form the
+                            'SMALLER selected hairpin end position if the larger hairpin end position is higher or lower than the end position...
+                            'that is this is a chronologically acceptable match and this structure contains both the MIR start and End.
+                            'If the MIRstart/End does not conform to these cases, then the hairpin containing the mir is a parent hairpin and should be
+                            'disregarded and the smaller hiarpins used instead. 
+NewMirTest:
+                            If MinPos >= TmpHP.Hairpins(TmpHPOri).StartPos AndAlso MaxPos <= TmpHP.Hairpins(TmpHPOri).EndPos Then
+                                'Do nothing... or first mask everyything out as a reference index...
+                            Else
+                                If Not (IsNothing(TmpHP.Hairpins(TmpHPOri).ParentHPs)) Then
+                                    'Get the parent hairpins
+                                    TmpParHPs = TmpHP.Hairpins(TmpHPOri).ParentHPs.Clone
+                                    'Sort it ascending to conform to the structure arrays
+                                    'Keep in mind that this does not minimize the inner load level
+                                    'being analyzed to the smallest possible inner level hairpin... it might be necessary to create an outer extraction loop
+                                    ReDim TmpHOSize(UBound(TmpParHPs))
+                                    For nHP As Integer = 0 To UBound(TmpParHPs)
+                                        ' ParentHPs holds 1-based indexes into Hairpins, hence the
+                                        ' -1.
+                                        TmpHOSize(nHP) = TmpHP.Hairpins(TmpParHPs(nHP) - 1).Size
+                                    Next
+                                    Array.Sort(TmpHOSize, TmpParHPs)
+                                    'Fix the order to correspond to the one used in the MIR tests
+                                    Array.Reverse(TmpParHPs)
+                                    For ParRegionTMP As Integer = 0 To UBound(TmpParHPs)
+                                        If MinPos <= TmpHP.Hairpins(TmpParHPs(ParRegionTMP) - 1).ApexOpenPos Then
+                                            TmpHPOri = TmpParHPs(ParRegionTMP) - 1
+                                            GoTo NewMirTest
+                                        ElseIf MaxPos >= TmpHP.Hairpins(TmpParHPs(ParRegionTMP) - 1).ApexOpenPos Then
+                                            TmpHPOri = TmpParHPs(ParRegionTMP) - 1
+                                            GoTo NewMirTest
+                                        End If
+                                    Next ParRegionTMP
+                                End If
+                            End If
+                        End If
+                        'Once these are ok, then we can just draw the new, masked array value...
+                        If IsNothing(TmpHPOri) = False Then
+                            'Add criteria to ensure that the Mir does not found the hairpin inside a larger
+                            'hairpin that has a better chance. Therefore no inner imported loop is checked for size
+                            'and a hairpin is picked, then verified to contain the mir, then verified if it is acceptable
+                            StartTestN = TmpHP.Hairpins(TmpHPOri).StartPos
+                            EndTestN = TmpHP.Hairpins(TmpHPOri).EndPos
+                            ApexOpenN = TmpHP.Hairpins(TmpHPOri).ApexOpenPos
+                            ApexCloseN = TmpHP.Hairpins(TmpHPOri).ApexClosePos
+                            'Select only one hairpin as the base... mask everything outside it and inside its apex
+                            If StartTestN > 1 Then
+                                Mid(NewHP.FoldString, 1, StartTestN - 1) = Replace(Mid(NewHP.FoldString, 1, StartTestN - 1), "(", ".")
+                                Mid(NewHP.FoldString, 1, StartTestN - 1) = Replace(Mid(NewHP.FoldString, 1, StartTestN - 1), ")", ".")
+                            End If
+                            If EndTestN < Len(NewHP.FoldString) Then
+                                Mid(NewHP.FoldString, EndTestN + 1, Len(NewHP.FoldString) - EndTestN) = Replace(Mid(NewHP.FoldString, EndTestN + 1, Len(NewHP.FoldString) - EndTestN), "(", ".")
+                                Mid(NewHP.FoldString, EndTestN + 1, Len(NewHP.FoldString) - EndTestN) = Replace(Mid(NewHP.FoldString, EndTestN + 1, Len(NewHP.FoldString) - EndTestN), ")", ".")
+                            End If
+                            ' Brackets inside the chosen hairpin's apex loop are masked too, so a
+                            ' nested branch there no longer counts as a second branch.
+                            Mid(NewHP.FoldString, ApexOpenN + 1, ApexCloseN - ApexOpenN - 1) = Replace(Mid(NewHP.FoldString, ApexOpenN + 1, ApexCloseN - ApexOpenN - 1), "(", ".")
+                            Mid(NewHP.FoldString, ApexOpenN + 1, ApexCloseN - ApexOpenN - 1) = Replace(Mid(NewHP.FoldString, ApexOpenN + 1, ApexCloseN - ApexOpenN - 1), ")", ".")
+                        Else
+                            ' No hairpin matched the MIRs.
+                            Return Nothing
+                        End If
+                    End If
+                End If
+            End If
+            'Cleanup the outer, probable non-conformities
+            Dim SPos As Integer = 1
+            Dim EPos As Integer = Len(NewHP.FoldString)
+            Dim CPos As Integer = SPos + EPos - 1
+            If IsNothing(MaxLen) = False Then
+                If MaxLen <> 0 Then
+                    ' TrimFoldStr gives a start and a length, and CPos turns them into an end:
+                    ' start 5 with length 20 gives 24.
+                    Dim tmpoArr = NewHP.TrimFoldStr(MaxLen)
+                    ' The apex alone is longer than MaxLen.
+                    If IsNothing(tmpoArr(0)) Then Return Nothing
+                    SPos = tmpoArr(1)
+                    EPos = tmpoArr(2)
+                    CPos = SPos + EPos - 1
+                    If TrimFoldStr = True Then
+                        'Determine if the trim mode is specified            
+                        NewHP.FoldString = tmpoArr(0)
+                    Else
+                        'The original fold string is conserved, but masked according to the modified return for tirmfoldstr
+                        If SPos > 1 Then
+                            'Mask the outer extended sequence regions...
+                            Mid(NewHP.FoldString, 1, SPos - 1) = Replace(Mid(NewHP.FoldString, 1, SPos - 1), "(", ".")
+                            Mid(NewHP.FoldString, 1, SPos - 1) = Replace(Mid(NewHP.FoldString, 1, SPos - 1), ")", ".")
+                        End If
+                        If CPos < Len(NewHP.FoldString) Then
+
+                            'Mask outside sequence reagions
+                            Mid(NewHP.FoldString, CPos + 1, Len(NewHP.FoldString) - CPos) = Replace(Mid(NewHP.FoldString, CPos + 1, Len(NewHP.FoldString) - CPos), "(", ".")
+                            Mid(NewHP.FoldString, CPos + 1, Len(NewHP.FoldString) - CPos) = Replace(Mid(NewHP.FoldString, CPos + 1, Len(NewHP.FoldString) - CPos), ")", ".")
+                        End If
+                    End If
+                End If
+            End If
+            Dim ISPos As Integer = 1
+            Dim IEPos As Integer = Len(NewHP.FoldString)
+            Dim ICPos As Integer = ISPos + IEPos - 1
+            ' Cuts the outer dots down to IntStart..IntEnd, and cuts Sequence at the same
+            ' positions.
+            If TrimFoldStr = True Then
+                ISPos = NewHP.IntStart
+                ICPos = NewHP.IntEnd
+                IEPos = ICPos - ISPos + 1
+                If ISPos > 1 OrElse ICPos < Len(NewHP.FoldString) Then
+                    NewHP.FoldString = Mid(NewHP.FoldString, ISPos, IEPos)
+                    NewHP.Sequence = Mid(NewHP.Sequence, ISPos, IEPos)
+                End If
+            End If
+            ' Only with SetMyFoldStr does this hairpin change. MIR positions shift left by ISPos -
+            ' 1 and are clamped to the new length, so with ISPos 11 a MIR at 15..36 moves to
+            ' 5..26. ISPos stays 1 unless TrimFoldStr is set, so untrimmed calls leave MIRs in
+            ' place. The MIR objects are shared with any MemberwiseClone copy, so the shift shows
+            ' there as well.
+            If SetMyFoldStr = True Then
+                'Cleans the mirs to match the new trimmed foldstring and foldstr
+                'Remask the array
+                Me.FoldString = NewHP.FoldString.Clone
+                Me.Sequence = NewHP.Sequence.Clone
+                If IsNothing(Me.MIRs) = False Then
+                    For Each cMir As MIR In Me.MIRs
+                        cMir.StartPos -= (ISPos - 1)
+                        If cMir.StartPos < 1 Then cMir.StartPos = 1
+                        cMir.EndPos -= (ISPos - 1)
+                        If cMir.EndPos > Len(Me.FoldString) Then cMir.EndPos = Len(Me.FoldString)
+                    Next cMir
+                End If
+            End If
+            Return NewHP.FoldString
         End Function
         Public Function BulgeCount() As Integer
             If IsNothing(Bulges) Then

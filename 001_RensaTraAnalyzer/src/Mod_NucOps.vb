@@ -336,7 +336,7 @@ ReadSeqFile_LabelEND:
         SeqLen = 0
 
         Do While CLine IsNot Nothing
-            If CLine = "//" Then Exit Do
+            If CLine = "//" OrElse Left(CLine, 1) = ">" Then Exit Do
             SeqArr = CheckSeq(CLine, True)
             SeqStr = SeqArr(0)
 

@@ -93,10 +93,53 @@ Partial Public Class RNAFold
 
     Public Function Analyze(Sequence As String, FoldModule As Executable, ReadPostScript As Boolean, _
         noLP As Boolean, ExecMode As ExecutionMode) As EntryList
-        Dim Res As EntryList
-
+        Dim Res As New EntryList
+        Res.Add(Sequence)
+        Analyze(Res, FoldModule, ReadPostScript, noLP, ExecMode)
         Return Res
     End Function
+
+    ''' <summary>
+    ''' Runs the module on EntryList through RF_In.txt and RF_Out.txt in HomeDirectory. The list
+    ''' counts as analyzed only when the output was read and every entry got a result.
+    ''' </summary>
+    Public Sub Analyze(EntryList As EntryList, FoldModule As Executable, ReadPostScript As Boolean, _
+        noLP As Boolean, ExecMode As ExecutionMode)
+        Dim StartTime As Date = Now
+        EntryList.AnalysisOK = False
+        For Each I As Entry In EntryList
+            I.FoldResults.Clear()
+            I.AnalysisOK = False
+        Next
+        CleanDirectory()
+        Write_ImputFile(EntryList, FoldModule, ReadPostScript)
+
+        Dim Args As String = Get_Module_Arguments(FoldModule)
+        Dim P As New Process
+        P.StartInfo.FileName = Get_Module_Path(FoldModule)
+        P.StartInfo.Arguments = Split(Args, "<")(0).Trim
+        P.StartInfo.WorkingDirectory = HomeDirectory
+        P.StartInfo.UseShellExecute = False
+        P.StartInfo.CreateNoWindow = True
+        P.StartInfo.RedirectStandardInput = True
+        P.StartInfo.RedirectStandardOutput = True
+        Try
+            P.Start()
+        Catch ex As Exception
+            ReqTime = Now - StartTime
+            Exit Sub
+        End Try
+        Dim OutText = P.StandardOutput.ReadToEndAsync()
+        P.StandardInput.Write(File.ReadAllText(Path.Combine(HomeDirectory, "RF_In.txt")))
+        P.StandardInput.Close()
+        P.WaitForExit()
+        If Args.Contains(">RF_Out.txt") Then File.WriteAllText(Path.Combine(HomeDirectory, "RF_Out.txt"), OutText.Result)
+        ReqTime = Now - StartTime
+
+        If Read_OutputFile(EntryList, FoldModule, ReadPostScript) Then
+            EntryList.AnalysisOK = EntryList.TrueForAll(Function(E) E.FoldResults.Count > 0)
+        End If
+    End Sub
 
     Public Sub Analyze(FoldModule As Executable, ReadPostScript As Boolean, noLP As Boolean, ExecMode As ExecutionMode)
 
@@ -151,8 +194,8 @@ Partial Public Class RNAFold
 
         ' Each header ">RF_<index>" carries the list position, and Read_OutputFile uses it to map
         ' results back. IndexOf gives the first match, so an Entry added twice shares one index.
-        For Each I As Entry In Entries
-            SW.WriteLine(">RF_" & Entries.IndexOf(I))
+        For Each I As Entry In EntryList
+            SW.WriteLine(">RF_" & EntryList.IndexOf(I))
             SW.WriteLine(I.Sequence)
             If FoldModule = Executable.RNAEval OrElse FoldModule = Executable.RNAPlot Then SW.WriteLine(I.DefaultFoldString)
         Next
