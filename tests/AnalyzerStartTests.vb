@@ -1,21 +1,10 @@
-Imports RensaTra_Analyzer.My
-
 ''' <summary>Part 001's start, its settings and its job list files.</summary>
 Public Class AnalyzerStartTests
-
-    Private Shared Function StartMainForm() As Form1
-        Dim App As New MyApplication
-        App.GetType.GetMethod("OnCreateMainForm", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(App, Nothing)
-        Dim F As Form1 = MyProject.Forms.Form1
-        F.LastListFile = Path.Combine(NewTempDir(), "Joblist.txt")
-        F.Show()
-        Return F
-    End Function
 
     <Fact>
     Public Sub StartCreatesForm1AndReadsTheSettings()
         Set_ScoreLenMax = 0
-        Using F = StartMainForm()
+        Using F = StartAnalyzer()
             Assert.Same(F, MainForm)
             Assert.Equal(Read_SetArr(SettProc_CurrPath)(0), CDbl(Set_ScoreLenMax))
             Assert.True(Set_ScoreLenMax >= 30)
@@ -24,15 +13,8 @@ Public Class AnalyzerStartTests
 
     <Fact>
     Public Sub SaveListThenOpenListRoundTripsTheQueue()
-        Using F = StartMainForm()
-            VMA.Jobs.Clear()
-            For Each Name In {"a.fasta", "b.gb"}
-                Dim J = DefaultJob.Copy
-                J.InpFilePath.Value = "/data/" & Name
-                J.OutFilePath.Value = "/data/" & Path.ChangeExtension(Name, ".mir")
-                J.WinSize.Value = 300
-                VMA.Jobs.Add(J)
-            Next
+        Using F = StartAnalyzer()
+            QueueJobs(F, {"/data/a.fasta", "/data/b.gb"}, Sub(J) J.WinSize.Value = 300)
             Dim ListFile = Path.Combine(NewTempDir(), "list.txt")
             F.WriteListFile(ListFile)
             VMA.Jobs.Clear()
@@ -48,9 +30,8 @@ Public Class AnalyzerStartTests
 
     <Fact>
     Public Sub OpenListRefusesAFileWithoutItsHeader()
-        Using F = StartMainForm()
-            VMA.Jobs.Clear()
-            VMA.Jobs.Add(DefaultJob.Copy)
+        Using F = StartAnalyzer()
+            QueueJobs(F, {"/data/a.fasta"})
             Dim ListFile = Path.Combine(NewTempDir(), "list.txt")
             File.WriteAllText(ListFile, "a.fasta" & vbTab & "a.mir" & vbCrLf)
             Dim Msgs = AnswerDialogs(Sub() F.ReadListFile(ListFile))
@@ -72,7 +53,7 @@ Public Class AnalyzerStartTests
             End Using
             Set_ScoreLenMax = 0
             Set_RepLenMax = 0
-            Using F = StartMainForm()
+            Using F = StartAnalyzer()
                 Assert.Equal(150, Set_ScoreLenMax)
                 Assert.Equal(60, Set_RepLenMax)
             End Using

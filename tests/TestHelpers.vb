@@ -1,6 +1,6 @@
 ''' <summary>
-''' Shared set-up for the tests: the folders that the build makes beside the exe, and the closing of
-''' the message boxes and dialogs that the programs open while a test drives them.
+''' Shared set-up for the tests: starting the programs as their own start does, their input files,
+''' and the closing of the message boxes and dialogs that they open while a test drives them.
 ''' </summary>
 Public Module TestHelpers
 
@@ -11,6 +11,13 @@ Public Module TestHelpers
         Dim D = Path.Combine(Path.GetTempPath(), "rt_" & Guid.NewGuid.ToString("N"))
         Directory.CreateDirectory(D)
         Return D
+    End Function
+
+    ''' <summary>A copy of a file from tests/data in a fresh folder.</summary>
+    Public Function DataFile(Name As String) As String
+        Dim Target = Path.Combine(NewTempDir(), Name)
+        File.Copy(Path.Combine(ExeDir, "data", Name), Target)
+        Return Target
     End Function
 
     ''' <summary>
@@ -38,6 +45,48 @@ Public Module TestHelpers
             T.Dispose()
         End Try
         Return Seen
+    End Function
+
+    ''' <summary>
+    ''' Starts RensaTra Analyzer as its MyApplication does: OnCreateMainForm makes Form1, and showing
+    ''' it runs Form1_Load. The job list file goes to a fresh folder.
+    ''' </summary>
+    Public Function StartAnalyzer() As RensaTra_Analyzer.Form1
+        Directory.CreateDirectory(Path.Combine(ExeDir, "ProgFiles", "SeqFiles"))
+        Dim App As New RensaTra_Analyzer.My.MyApplication
+        App.GetType.GetMethod("OnCreateMainForm", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(App, Nothing)
+        Dim F = RensaTra_Analyzer.My.MyProject.Forms.Form1
+        F.LastListFile = Path.Combine(NewTempDir(), "Joblist.txt")
+        F.Show()
+        Return F
+    End Function
+
+    ''' <summary>Queues one job per input as Add File does; Change stands for Job Options.</summary>
+    Public Sub QueueJobs(F As RensaTra_Analyzer.Form1, Inputs As String(), Optional Change As Action(Of Job) = Nothing)
+        VMA.Jobs.Clear()
+        For Each Inp In Inputs
+            Dim J = DefaultJob.Copy
+            J.MyAnalyzer = VMA
+            J.InpFilePath.Value = Inp
+            J.OutFilePath.Value = Path.ChangeExtension(Inp, ".mir")
+            If Change IsNot Nothing Then Change(J)
+            VMA.Jobs.Add(J)
+        Next
+        F.Reset_JobListView()
+    End Sub
+
+    ''' <summary>Runs Form1's Go on the calling thread, answering its message boxes with Answer.</summary>
+    Public Function RunGo(F As RensaTra_Analyzer.Form1, Optional Answer As Func(Of Form, DialogResult) = Nothing) As List(Of String)
+        Dim Go = GetType(RensaTra_Analyzer.Form1).GetMethod("Go", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        Return AnswerDialogs(Sub() Go.Invoke(F, Nothing), Answer)
+    End Function
+
+    ''' <summary>Reads a .mir with part 001's own reader.</summary>
+    Public Function ReadMir(MirPath As String) As RensaTraFile
+        Dim R As New RensaTraFile
+        R.RensaTraFilePath = MirPath
+        R.Read_RensaTraFile()
+        Return R
     End Function
 
 End Module

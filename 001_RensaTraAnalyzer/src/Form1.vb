@@ -682,6 +682,7 @@ Nxtfile:
     ''' also called from the worker thread.
     ''' </summary>
     Public Sub SetState()
+        If InvokeRequired Then Invoke(New MethodInvoker(AddressOf SetState)) : Exit Sub
 
         Dim run As Integer
 
@@ -1113,6 +1114,21 @@ Nxtfile:
 
     Private Sub CTLog_SelAll_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CTLog_SelAll.Click
         TextBox_Prog.SelectAll()
+    End Sub
+
+    ''' <summary>
+    ''' Selects the next occurrence of the asked text after the current selection, case ignored,
+    ''' and starts again from the top when there is none below.
+    ''' </summary>
+    Private Sub CTLog_Find_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CTLog_Find.Click
+        Dim FindStr As String = InputBox("Find in log:", "Find")
+        If FindStr = "" Then Exit Sub
+        Dim Pos As Integer = TextBox_Prog.Text.IndexOf(FindStr, TextBox_Prog.SelectionStart + TextBox_Prog.SelectionLength, StringComparison.OrdinalIgnoreCase)
+        If Pos < 0 Then Pos = TextBox_Prog.Text.IndexOf(FindStr, StringComparison.OrdinalIgnoreCase)
+        If Pos < 0 Then MsgBox("""" & FindStr & """ was not found.") : Exit Sub
+        TextBox_Prog.Focus()
+        TextBox_Prog.Select(Pos, FindStr.Length)
+        TextBox_Prog.ScrollToCaret()
     End Sub
 
     Private Sub FMHelp_About_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FMHelp_About.Click

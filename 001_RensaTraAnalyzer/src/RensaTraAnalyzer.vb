@@ -270,6 +270,7 @@ Public Class RensaTraAnalyzer
     End Sub
 
     Public Sub ClearLog()
+        If MainForm.InvokeRequired Then MainForm.Invoke(New MethodInvoker(AddressOf ClearLog)) : Exit Sub
         Log.Clear()
     End Sub
 
@@ -277,6 +278,7 @@ Public Class RensaTraAnalyzer
     ''' DoEvents lets the form repaint and handle input while the analysis runs on the UI thread.
     ''' </summary>
     Public Sub AppendToLog(ByVal AppendTxt As String)
+        If MainForm.InvokeRequired Then MainForm.Invoke(New Action(Of String)(AddressOf AppendToLog), AppendTxt) : Exit Sub
         Dim TmpText As String = Log.Text
         TmpText &= AppendTxt
         Log.Text = TmpText
@@ -291,6 +293,7 @@ Public Class RensaTraAnalyzer
     ''' then the divider before the text.
     ''' </summary>
     Public Sub LogEntry(Optional ByVal LogText As String = "", Optional ByVal PrecLines As String = "", Optional ByVal AppLines As String = "")
+        If MainForm.InvokeRequired Then MainForm.Invoke(New Action(Of String, String, String)(AddressOf LogEntry), LogText, PrecLines, AppLines) : Exit Sub
         Dim LineSpecArr As Object
         Dim CurrStr1 As String
 
@@ -448,7 +451,7 @@ Public Class RensaTraAnalyzer
 
         ET = Date.Now.Subtract(StartTime)
         AnalysisTimeString = Math.Round(ET.Hours, 0) & " hours, " & Math.Round(ET.Minutes, 0) & " minutes, " & Math.Round(ET.Seconds, 0) & " seconds"
-        MF.TextBox_Prog.AppendText(Now & vbTab & "Done extracting, extracted " & TotalNucs & " Nucleotides total" & vbCrLf & LeaderTab & "Total time required: " & AnalysisTimeString & LineSep & DivLine & LineSep)
+        LogEntry(Now & vbTab & "Done extracting, extracted " & TotalNucs & " Nucleotides total" & vbCrLf & LeaderTab & "Total time required: " & AnalysisTimeString & LineSep & DivLine & LineSep)
 
         MainForm.Label_CurrTask.Text = ""
         MainForm.ProgressBar_Task.Value = 0
@@ -613,13 +616,13 @@ Public Class RensaTraAnalyzer
                     SearchRes = ThisJob.AnalyzeWindows(WinStartPos, WinEndPos, WindOrient)
                 Catch ex As Exception
                     If ex.Message = "RNAFold Error" Then
-                        Dim MsgBoxRes = MsgBox("A problem occured while executing RNAFold." & vbCrLf & "Please choose how to proceed.", MsgBoxStyle.AbortRetryIgnore)
+                        Dim MsgBoxRes = MainForm.Invoke(New Func(Of Object, MsgBoxStyle, Object, MsgBoxResult)(AddressOf MsgBox), "A problem occured while executing RNAFold." & vbCrLf & "Please choose how to proceed.", MsgBoxStyle.AbortRetryIgnore, Nothing)
                         If MsgBoxRes = vbAbort Then
                             Throw New Exception("RNAFold was aborted")
                         ElseIf MsgBoxRes = vbRetry Then
                             Continue Do
                         ElseIf MsgBoxRes = vbIgnore Then
-                            MsgBoxRes = MsgBox("Ignoring an error might result in an inaccurate prediction." & vbCrLf & "Please confirm your choice.", MsgBoxStyle.AbortRetryIgnore)
+                            MsgBoxRes = MainForm.Invoke(New Func(Of Object, MsgBoxStyle, Object, MsgBoxResult)(AddressOf MsgBox), "Ignoring an error might result in an inaccurate prediction." & vbCrLf & "Please confirm your choice.", MsgBoxStyle.AbortRetryIgnore, Nothing)
                             If MsgBoxRes = vbAbort Then
                                 Throw New Exception("RNAFold was aborted")
                             ElseIf MsgBoxRes = vbRetry Then
@@ -959,6 +962,7 @@ Public Class RensaTraAnalyzer
     End Function
 
     Public Function HighlightListViewItem(Optional ByVal ItemIndex As Object = Nothing, Optional ByVal BackColor As Object = Nothing, Optional ByVal ForeColor As Object = Nothing)
+        If MainForm.InvokeRequired Then Return MainForm.Invoke(New Func(Of Object, Object, Object, Object)(AddressOf HighlightListViewItem), ItemIndex, BackColor, ForeColor)
         ' All rows are reset first, so only one row is highlighted at a time. When both colours
         ' are given only BackColor is applied.
         ResetListViewItems()
@@ -990,6 +994,7 @@ Public Class RensaTraAnalyzer
     End Function
 
     Public Function SetProgress()
+        If MainForm.InvokeRequired Then Return MainForm.Invoke(New Func(Of Object)(AddressOf SetProgress))
 
         ' Clamped because processed nucleotides may exceed the estimate. A ProgressBar rejects
         ' values above its Maximum.
