@@ -939,7 +939,7 @@ Public Class Form1
         Dim Sw As New StringWriter
 
         For Each Hp As RensaTraFile.Hairpin In RensaTraFile.FiltHairpins
-            HairpinStr = Hp.Fold.Sequence
+            HairpinStr = Hp.Sequence
             ApexPosLowAbs = Hp.ApexOpenPos
             ApexPosUpAbs = Hp.ApexClosePos
 

@@ -7,7 +7,7 @@ Public Class Form_Stringency
 
     Private _RensatraFile As RensaTraFile
     Private _RensaTraFileStemLoops As Dictionary(Of RensaTraFile.Hairpin, RNAStructure.StemLoop) = New Dictionary(Of RensaTraFile.Hairpin, RNAStructure.StemLoop)
-    Private _OrgScores As Dictionary(Of Hairpin, Double) = New Dictionary(Of Hairpin, Double)
+    Private _OrgScores As Dictionary(Of RensaTraFile.Hairpin, Double) = New Dictionary(Of RensaTraFile.Hairpin, Double)
 
     Private _OrgPenWeight As Double
     Private trbWeight_MouseDown_value As Integer
@@ -122,7 +122,7 @@ Public Class Form_Stringency
         ' Puts back the weight and scores from when the file was set, then refreshes the main list
         ' the same way.
         StatScorer.PenaltyMasterWeight = _OrgPenWeight
-        For Each hp2 As Hairpin In RensaTraFile.Hairpins
+        For Each hp2 As RensaTraFile.Hairpin In RensaTraFile.Hairpins
             hp2.RefScore = CSng(_OrgScores(hp2))
 
         Next

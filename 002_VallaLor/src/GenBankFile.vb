@@ -258,7 +258,8 @@ Public Class GenBankFile
                 gb.Type = En.File.Type.FASTA
                 ' The whole header line, ">" included, is kept as the locus name.
                 gb.LocusName = Line
-                Line = sgb.ReadToEnd
+                ' The record ends at the next header line.
+                Line = Split(sgb.ReadToEnd, vbLf & ">")(0)
             Else
                 gb.Type = En.File.Type.Nucleotide
                 ' A plain file has no header, so its first line is part of the sequence.
@@ -495,13 +496,13 @@ Public Class GenBankFile
         Public Function IDProperty() As GBFeat_Property
             If Not IsNothing(Me.Properties) Then
                 If Not ParentFile.FeatNameType = CStr("") Then
-                    For Each X In Me.Properties
+                    For Each X As GBFeat_Property In Me.Properties
                         If X.Type = ParentFile.FeatNameType Then
                             Return X
                         End If
                     Next X
                 End If
-                For Each X In Me.Properties
+                For Each X As GBFeat_Property In Me.Properties
                     If Not X.Text = CStr("") Then
                         Return X
                     End If
@@ -512,7 +513,7 @@ Public Class GenBankFile
         End Function
         Public Function GetID() As String
             If Not IsNothing(Me.Properties) Then
-                For Each X In Me.Properties
+                For Each X As GBFeat_Property In Me.Properties
                     ' Without an "SE_ID" property the ID is "?".
                     If X.Type = CStr("SE_ID") Then Return X.Text
                 Next X

@@ -100,9 +100,9 @@ Public Class HairpinViewer
             Dim HPStart As Integer = HPStr(1)
             Dim HPLen As Integer = HPStr(2)
             ' Mid is 1-based, so HPStart from TrimFoldStr is read as a 1-based start position.
-            Seq = Mid(SelHP(False), HPStart, HPLen)
+            Seq = Mid(SelHP.Sequence(False), HPStart, HPLen)
         Else
-            Seq = SelHP(False)
+            Seq = SelHP.Sequence(False)
             FoldStr = SelHP.FoldString
         End If
 

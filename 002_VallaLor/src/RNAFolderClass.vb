@@ -101,6 +101,33 @@ Public Class RNAFolderClass
             End If
         Next
     End Sub
+    ''' <summary>
+    ''' Runs the module on the entries in Dir_Temp, as File_Bat_GetText says, and reads the results.
+    ''' </summary>
+    Public Sub Analyze()
+        Dim StartTime As Date = Now
+        If Not System.IO.Directory.Exists(Dir_Temp) Then System.IO.Directory.CreateDirectory(Dir_Temp)
+        Dir_Temp_Clean(False)
+        Dir_Temp_Prepare()
+        File_In_Write()
+        Dim Args As String = File_Bat_GetText()
+        Dim P As New System.Diagnostics.Process
+        P.StartInfo.FileName = Dir_Temp_GetModulePath()
+        P.StartInfo.Arguments = Split(Split(Args, "<")(0), " ", 2)(1).Trim
+        P.StartInfo.WorkingDirectory = Dir_Temp
+        P.StartInfo.UseShellExecute = False
+        P.StartInfo.CreateNoWindow = True
+        P.StartInfo.RedirectStandardInput = True
+        P.StartInfo.RedirectStandardOutput = True
+        P.Start()
+        Dim OutText = P.StandardOutput.ReadToEndAsync()
+        P.StandardInput.Write(System.IO.File.ReadAllText(System.IO.Path.Combine(Dir_Temp, "RF_In.txt")))
+        P.StandardInput.Close()
+        P.WaitForExit()
+        If Args.Contains(">RF_Out.txt") Then System.IO.File.WriteAllText(System.IO.Path.Combine(Dir_Temp, "RF_Out.txt"), OutText.Result)
+        ReqTime = Now - StartTime
+        File_Out_Read()
+    End Sub
     Public Sub File_In_Write()
         Dim x As New System.IO.StreamWriter(System.IO.Path.Combine(Dir_Temp, "RF_In.txt"), False)
         Dim cEntry As Entry

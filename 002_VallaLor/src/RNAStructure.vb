@@ -432,7 +432,7 @@ Public Class RNAStructure
         ''' stem-loops are changed in place. Only regions kept by MaxStemLen are counted.
         ''' </summary>
         Public Overloads Shared Function GetStatistics(ByVal stemloops As IEnumerable(Of StemLoop), Optional ByVal MaxStemLen As Integer = -1, Optional ByVal MinLoopSize As Integer = -1) As String
-            Dim StatsArrays As New Dictionary(Of String, TelteTec.Statistics.AverageStatisticsList)
+            Dim StatsArrays As New Dictionary(Of String, AGMath.Statistics.AverageStatisticsList)
             Dim VMAM_Arrays As New Dictionary(Of String, List(Of Integer))
             Dim output As New StringBuilder
 
@@ -457,16 +457,16 @@ Public Class RNAStructure
                 "Bulges_AverIndex"}
 
             Dim SLDict As New Dictionary(Of String, Double)
-            Dim AOLDict As New Dictionary(Of String, TelteTec.Statistics.AverageStatisticsList)
+            Dim AOLDict As New Dictionary(Of String, AGMath.Statistics.AverageStatisticsList)
             For Each property_array As String() In {list_properties, property_types}
                 For Each label As String In property_array
                     If property_array Is list_properties Then
-                        AOLDict.Add(label, New TelteTec.Statistics.AverageStatisticsList(""))
+                        AOLDict.Add(label, New AGMath.Statistics.AverageStatisticsList(""))
                     Else
                         SLDict.Add(label, 0)
                     End If
 
-                    StatsArrays.Add(label, New TelteTec.Statistics.AverageStatisticsList(""))
+                    StatsArrays.Add(label, New AGMath.Statistics.AverageStatisticsList(""))
                     VMAM_Arrays.Add(label, New List(Of Integer))
                     ' Gives 101 bins, index 0 to 100, one per floored value.
                     For i As Integer = 0 To 100
@@ -549,7 +549,7 @@ Public Class RNAStructure
                 Next
             Next
 
-            For Each stats As TelteTec.Statistics.AverageStatisticsList In StatsArrays.Values
+            For Each stats As AGMath.Statistics.AverageStatisticsList In StatsArrays.Values
                 stats.CalculateStatistics()
             Next
 

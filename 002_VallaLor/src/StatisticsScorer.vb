@@ -1,7 +1,7 @@
-Imports AGMath
-Imports AGMath.Statistics
+Imports VallaLor.AGMath
+Imports VallaLor.AGMath.Statistics
 
-Imports RNAStructure
+Imports VallaLor.RNAStructure
 
 
 Public Class StatisticsScorer
