@@ -34,7 +34,8 @@ Public Module TestHelpers
                                    ' Mono's message box draws its text itself and keeps it in a private field.
                                    Dim Msg = F.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
                                    Seen.Add(F.Text & ": " & If(Msg Is Nothing, String.Join(" ", F.Controls.Cast(Of Control).Select(Function(C) C.Text)), Msg.GetValue(F)))
-                                   F.DialogResult = If(Answer Is Nothing, DialogResult.OK, Answer(F))
+                                   Dim Result = If(Answer Is Nothing, DialogResult.OK, Answer(F))
+                                   If Result <> DialogResult.None Then F.DialogResult = Result
                                Next
                            End Sub
         T.Start()
@@ -87,6 +88,42 @@ Public Module TestHelpers
         R.RensaTraFilePath = MirPath
         R.Read_RensaTraFile()
         Return R
+    End Function
+
+    ''' <summary>
+    ''' Answers a file dialog as a user does, typing FilePath and clicking Open or Save. Other
+    ''' dialogs get OK.
+    ''' </summary>
+    Public Function TypeFileName(FilePath As String) As Func(Of Form, DialogResult)
+        Return Function(F)
+                   Dim All = AllControls(F)
+                   Dim Box = All.OfType(Of ComboBox).FirstOrDefault(Function(C) C.GetType Is GetType(ComboBox) AndAlso C.DropDownStyle = ComboBoxStyle.DropDown)
+                   If Box Is Nothing Then Return DialogResult.OK
+                   Box.Text = FilePath
+                   All.OfType(Of Button).First(Function(B) B.Text = "Open" OrElse B.Text = "Save").PerformClick()
+                   Return DialogResult.None
+               End Function
+    End Function
+
+    Public Function AllControls(C As Control) As List(Of Control)
+        Dim L As New List(Of Control)
+        For Each Child As Control In C.Controls
+            L.Add(Child)
+            L.AddRange(AllControls(Child))
+        Next
+        Return L
+    End Function
+
+    ''' <summary>Starts VallaLor as its Sub Main does, with its default Form1.</summary>
+    Public Function StartVallaLor() As VallaLor.Form1
+        Dim F = VallaLor.My.MyProject.Forms.Form1
+        F.Show()
+        Return F
+    End Function
+
+    ''' <summary>Opens a copy of a .mir from tests/data through File › Open; returns the messages shown.</summary>
+    Public Function OpenMir(F As VallaLor.Form1, Optional Name As String = "b.mir") As List(Of String)
+        Return AnswerDialogs(Sub() F.OpenFile(), TypeFileName(DataFile(Name))).Where(Function(M) Not M.StartsWith("Open:")).ToList
     End Function
 
 End Module
