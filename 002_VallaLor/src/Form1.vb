@@ -260,6 +260,7 @@ Public Class Form1
         FltForm.Location = Point
         If FltForm.ShowDialog = DialogResult.OK Then
             WriteFilterSettings()
+            SortHairpins()
             ApplyFilter()
         End If
     End Sub

@@ -393,7 +393,8 @@ Public Class RENSATRA_Chart
         Dim CoordStr As String
         Dim StartPos As Integer
         Dim RCount As Integer
-        CoordStr = e.AttrValues("coords")
+        ' The whole attribute is sought, so coords 5,10,15,20 do not match inside 25,10,15,20.
+        CoordStr = "coords=""" & e.AttrValues("coords") & """"
         StartPos = InStr(My_ImageMap, CoordStr, CompareMethod.Binary)
         RCount = 0
         ' Starting at -1 searches from the end, so if two points share the same coords string, the

@@ -2380,7 +2380,7 @@ NxtSub:
         ''' <summary>
         ''' Returns True when the hairpin passes every set limit. For the class check, "RM" needs
         ''' repeats allowed; other classes are checked by their second letter, so "MM" needs main
-        ''' and "MS" needs sub hairpins.
+        ''' and "MS" needs sub hairpins. An unclassified hairpin, with an empty class, never passes.
         ''' </summary>
         Public Function FilterHP(ByVal HP As Hairpin) As Boolean
 
@@ -2391,7 +2391,7 @@ NxtSub:
             If HP.HPClass = "RM" Then
                 If InStr(ClassStr(), "R", CompareMethod.Text) = 0 Then Return False
             Else
-                If InStr(ClassStr(), Mid(HP.HPClass, 2), CompareMethod.Text) = 0 Then Return False
+                If HP.HPClass = "" OrElse InStr(ClassStr(), Mid(HP.HPClass, 2), CompareMethod.Text) = 0 Then Return False
             End If
 
             If MinSize <> 0 Then
