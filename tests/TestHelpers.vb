@@ -116,14 +116,28 @@ Public Module TestHelpers
 
     ''' <summary>Starts VallaLor as its Sub Main does, with its default Form1.</summary>
     Public Function StartVallaLor() As VallaLor.Form1
+        File.Delete(Path.Combine(ExeDir, "ProgFiles", "FltSett.txt"))
         Dim F = VallaLor.My.MyProject.Forms.Form1
         F.Show()
         Return F
     End Function
 
     ''' <summary>Opens a copy of a .mir from tests/data through File › Open; returns the messages shown.</summary>
-    Public Function OpenMir(F As VallaLor.Form1, Optional Name As String = "b.mir") As List(Of String)
-        Return AnswerDialogs(Sub() F.OpenFile(), TypeFileName(DataFile(Name))).Where(Function(M) Not M.StartsWith("Open:")).ToList
+    Public Function OpenMir(F As VallaLor.Form1, Optional MirPath As String = Nothing) As List(Of String)
+        Return AnswerDialogs(Sub() F.OpenFile(), TypeFileName(If(MirPath, DataFile("b.mir")))).Where(Function(M) Not M.StartsWith("Open:")).ToList
+    End Function
+
+    ''' <summary>Answers an input box by typing Text and clicking OK; message boxes get OK.</summary>
+    Public Function TypeInto(Text As String) As Func(Of Form, DialogResult)
+        Return Function(F)
+                   Dim All = AllControls(F)
+                   Dim Box = All.OfType(Of TextBox).FirstOrDefault
+                   If Box IsNot Nothing Then Box.Text = Text
+                   Dim OK = All.OfType(Of Button).FirstOrDefault(Function(B) B.Text = "OK")
+                   If OK Is Nothing Then Return DialogResult.OK
+                   OK.PerformClick()
+                   Return DialogResult.None
+               End Function
     End Function
 
 End Module

@@ -368,6 +368,11 @@ Public Class Form1
 
         RensaTraFile = New RensaTraFile
         RensaTraFile = RensaTraFile.Read_RensaTraFile(fil.FileName)
+        If IsNothing(RensaTraFile) Then
+            Form_Wait.Close()
+            MsgBox("The Selected File is not a Valid RensaTra File.")
+            Exit Sub
+        End If
         _Stringency = 0
         RensaTraFile.FileName = fil.FileName
 

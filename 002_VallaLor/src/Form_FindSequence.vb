@@ -17,10 +17,11 @@ Public Class Form_FindSequence
     End Sub
 
     Private Sub Button_Find_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button_Find.Click
-        Dim Query As String = UCase(RNAtoDNA(TextBox_Sequence.Text.Trim))
+        Dim Query As String = TextBox_Sequence.Text.Trim
         Hits.Clear()
         Button_Next.Enabled = False
         If Query = "" Then MsgBox("Please enter a sequence to find.") : Exit Sub
+        Query = UCase(RNAtoDNA(Query))
         Dim Size As Integer = MyFile.SequenceSize
         For Orient As Byte = 0 To 1
             Dim Strand As String = UCase(RNAtoDNA(MyFile.SubSequence(1, Size, Orient)))
