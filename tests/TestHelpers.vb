@@ -22,7 +22,7 @@ Public Module TestHelpers
 
     ''' <summary>
     ''' Runs Act while a timer answers every modal window that opens on top of the open forms with
-    ''' Answer (DialogResult.OK by default). Returns the texts those windows showed.
+    ''' Answer (DialogResult.OK by default), each once. Returns the texts those windows showed.
     ''' </summary>
     Public Function AnswerDialogs(Act As Action, Optional Answer As Func(Of Form, DialogResult) = Nothing) As List(Of String)
         Dim Seen As New List(Of String)
@@ -31,6 +31,7 @@ Public Module TestHelpers
         AddHandler T.Tick, Sub()
                                For Each F As Form In Application.OpenForms.Cast(Of Form).ToList
                                    If Known.Contains(F) OrElse Not F.Visible OrElse Not F.Modal Then Continue For
+                                   Known.Add(F)
                                    ' Mono's message box draws its text itself and keeps it in a private field.
                                    Dim Msg = F.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
                                    Seen.Add(F.Text & ": " & If(Msg Is Nothing, String.Join(" ", F.Controls.Cast(Of Control).Select(Function(C) C.Text)), Msg.GetValue(F)))
@@ -91,7 +92,8 @@ Public Module TestHelpers
     End Function
 
     ''' <summary>
-    ''' Answers a file dialog as a user does, typing FilePath and clicking Open or Save. Other
+    ''' Answers a file dialog as a user does, typing FilePath (Nothing keeps the offered name)
+    ''' and clicking Open or Save. Other
     ''' dialogs get OK.
     ''' </summary>
     Public Function TypeFileName(FilePath As String) As Func(Of Form, DialogResult)
@@ -99,7 +101,7 @@ Public Module TestHelpers
                    Dim All = AllControls(F)
                    Dim Box = All.OfType(Of ComboBox).FirstOrDefault(Function(C) C.GetType Is GetType(ComboBox) AndAlso C.DropDownStyle = ComboBoxStyle.DropDown)
                    If Box Is Nothing Then Return DialogResult.OK
-                   Box.Text = FilePath
+                   If FilePath IsNot Nothing Then Box.Text = FilePath
                    All.OfType(Of Button).First(Function(B) B.Text = "Open" OrElse B.Text = "Save").PerformClick()
                    Return DialogResult.None
                End Function

@@ -307,7 +307,7 @@ Public Class Form_ArrayImport
 
                     If Not IsNothing(Lines) Then
 
-                        If HeaderLine <= Me.Lines.Length - 1 Then
+                        If HeaderLine <= Me.Lines.Length Then
 
                             Dim AllHeaders() As String
 
@@ -363,10 +363,10 @@ Public Class Form_ArrayImport
 
                             FlagTabs = Nothing
 
-                            ' The extension comparison is case-sensitive. FlagTabs ends up with
+                            ' The extension comparison ignores case. FlagTabs ends up with
                             ' Flags first and Autoflag second when both exist, as file column
                             ' indices.
-                            If Path.GetExtension(ResultsFile) = ".gpr" Then
+                            If LCase(Path.GetExtension(ResultsFile)) = ".gpr" Then
                                 ThisIndex = Array.IndexOf(AllHeaders, """Flags""")
                                 If ThisIndex < 0 Then ThisIndex = Array.IndexOf(AllHeaders, "Flags")
                                 If ThisIndex >= 0 Then

@@ -59,6 +59,7 @@ Public Class Form_ArrayRead
             ComboBox_Mode.SelectedIndex = 0
             ComboBox_Mode.Enabled = False
         End If
+        TestSettings()
     End Sub
 
     Function CountChars(ByVal Str As String, ByVal AChar As String) As Integer

@@ -1,0 +1,112 @@
+Imports VallaLor
+
+''' <summary>Tools › Microarrays: probe design, the analysis of a scanned array, and their averages.</summary>
+Public Class MicroarrayTests
+
+    ''' <summary>Clicks a button once the dialog's own loop runs, so that the dialogs it opens get answered too.</summary>
+    Private Shared Function ClickLater(D As Form, B As Button) As DialogResult
+        D.BeginInvoke(New MethodInvoker(AddressOf B.PerformClick))
+        Return DialogResult.None
+    End Function
+
+    ''' <summary>Designs with two replicates, 5' and 3' linkers and no controls; returns the probe file's lines and the count shown.</summary>
+    Private Shared Function Design(F As VallaLor.Form1, Target As String, ByRef Shown As String) As String()
+        Dim Count As String = Nothing
+        AnswerDialogs(Sub() F.MM_Tools_MicroArrayDesign.PerformClick(),
+                      Function(D)
+                          Dim Frm = TryCast(D, Form_ArrayOligos)
+                          If Frm Is Nothing Then Return TypeFileName(Target)(D)
+                          Frm.CheckBox_Mismatch.Checked = False
+                          Frm.CheckBox_Flanking.Checked = False
+                          Frm.NumericUpDown_mirOligoRepCount.Value = 2
+                          Frm.CheckBox_Linker5.Checked = True : Frm.TextBox_Linker5.Text = "AAAAA"
+                          Frm.CheckBox_Linker3.Checked = True : Frm.TextBox_Linker3.Text = "CCCCC"
+                          Count = Frm.Label_OligoCount.Text
+                          Return ClickLater(D, Frm.Button_Go)
+                      End Function)
+        Shown = Count
+        Return File.ReadAllLines(Target)
+    End Function
+
+    <Fact>
+    Public Sub DesignWritesTheCountedProbesNamedAndTakenFromTheHairpins()
+        Using F = StartVallaLor()
+            OpenMir(F)
+            Dim Shown As String = Nothing
+            Dim Lines = Design(F, Path.Combine(NewTempDir(), "probes.txt"), Shown)
+            Dim HPs = F.RensaTraFile.FiltHairpins
+            Assert.Equal(CStr(HPs.Length * 4), Shown)
+            Assert.InRange(Lines.Length, HPs.Length * 4 - 4, HPs.Length * 4)
+            Dim Seq = F.RensaTraFile.Sequence.ToUpper
+            For Each HP In HPs
+                For Each Suffix In {"_5p_R1", "_5p_R2", "_3p_R1", "_3p_R2"}
+                    Dim Line = Lines.SingleOrDefault(Function(L) L.StartsWith(HP.Name & Suffix & vbTab))
+                    ' A probe that would run past the end of the linear sequence is left out.
+                    If Line Is Nothing Then Assert.True(HP.EndPos_Abs > Seq.Length - 30, HP.Name & Suffix) : Continue For
+                    Dim Probe = Line.Split(vbTab)(1)
+                    Assert.StartsWith("AAAAA", Probe)
+                    Assert.EndsWith("CCCCC", Probe)
+                    Dim Core = Probe.Substring(5, Probe.Length - 10)
+                    Assert.Equal(30, Core.Length)
+                    ' Probes of a direct hairpin are its reverse complement, those of a reverse one read the forward strand;
+                    ' measured from the loop, a probe may reach past the hairpin's start.
+                    Dim OnForward As String = UCase(If(HP.Orientation = 0, RevCompSeq(Core), Core))
+                    Dim At As Integer = Seq.IndexOf(OnForward) + 1
+                    Assert.InRange(At, CInt(HP.StartPos_Abs) - 30, CInt(HP.EndPos_Abs))
+                Next
+            Next
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AnalysisRanksTheHairpinsAndLeavesOutFlaggedAndUnknownSpots()
+        Using F = StartVallaLor()
+            OpenMir(F)
+            Dim Shown As String = Nothing
+            Dim Probes = Design(F, Path.Combine(NewTempDir(), "probes.txt"), Shown).Select(Function(L) L.Split(vbTab)(0)).ToList
+            Dim HPs = F.RensaTraFile.FiltHairpins
+            Dim Best = HPs(HPs.Length - 1).Name, Second = HPs(0).Name
+            ' A GenePix-like file with an upper-case extension: the best hairpin's spots are brightest, one spot
+            ' is flagged with a value that would top everything, and one spot names no hairpin.
+            Dim Rows As New List(Of String) From {"""Name""" & vbTab & """F635 Mean""" & vbTab & """F532 Mean""" & vbTab & """Flags"""}
+            For Each P In Probes
+                Dim HP = P.Split("_"c)(0)
+                Rows.Add(P & vbTab & If(HP = Best, 9000, If(HP = Second, 5000, 1000)) & vbTab & "1000" & vbTab & "0")
+            Next
+            Rows.Add(Probes(2).Replace("_R1", "_R3") & vbTab & "90000" & vbTab & "1000" & vbTab & "-100")
+            Rows.Add("NOHAIRPIN_5p_R1" & vbTab & "80000" & vbTab & "1000" & vbTab & "0")
+            Dim Scan = Path.Combine(NewTempDir(), "scan.GPR")
+            File.WriteAllLines(Scan, Rows)
+
+            Dim Msgs = AnswerDialogs(Sub() F.MM_Tools_MicroArrayAnalysis.PerformClick(),
+                                     Function(D)
+                                         If TypeOf D Is Form_ArrayImport Then Return ClickLater(D, DirectCast(D, Form_ArrayImport).Button_Next)
+                                         If TypeOf D Is Form_ArrayRead Then
+                                             Dim Rd = DirectCast(D, Form_ArrayRead)
+                                             Rd.ComboBox_Mode.SelectedIndex = 0
+                                             Return ClickLater(D, Rd.Button_Go)
+                                         End If
+                                         If AllControls(D).OfType(Of ComboBox).Any Then Return TypeFileName(If(D.Text = "Open", Scan, Nothing))(D)
+                                         Return DialogResult.No
+                                     End Function)
+            Assert.Contains(Msgs, Function(M) M.Contains("Open File?"))
+            Dim Report = File.ReadAllLines(Path.Combine(Path.GetDirectoryName(Scan), "scan_RensaTra.txt"))
+            Assert.Contains("No. of Flagged Spots:" & vbTab & "1", Report)
+            Dim Ranked = Report.SkipWhile(Function(L) Not L.StartsWith("Name" & vbTab & "Score")).Skip(1).TakeWhile(Function(L) L <> "").Select(Function(L) L.Split(vbTab)(0)).ToList
+            Assert.Equal(HPs.Length, Ranked.Count)
+            Assert.Equal({Best, Second}, Ranked.Take(2))
+            Assert.DoesNotContain("NOHAIRPIN", Ranked)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AverageGivesMeanMedianAndMode()
+        Dim Values As Decimal() = {7, 2, 9, 2, 5, 3}
+        Assert.Equal(4.666667D, Math.Round(Mathematical.Average(Values, Mathematical.AverageType.Mean), 6))
+        Assert.Equal(4D, Mathematical.Average(Values, Mathematical.AverageType.Median))
+        Assert.Equal(5D, Mathematical.Average({7D, 5D, 1D}, Mathematical.AverageType.Median))
+        Assert.Equal(2D, Mathematical.Average(Values, Mathematical.AverageType.Mode))
+        Assert.Equal(3D, Mathematical.Average({9D, 3D, 9D, 3D}, Mathematical.AverageType.Mode))
+    End Sub
+
+End Class
