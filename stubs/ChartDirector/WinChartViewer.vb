@@ -52,8 +52,10 @@ Public Class WinChartViewer
         End Set
     End Property
 
+    ''' <summary>Shows Text beside the pointer until it leaves the hot spot.</summary>
     Public Sub ShowToolTip(Text As String)
-        Tip.SetToolTip(Me, Text)
+        Dim P = PointToClient(Cursor.Position)
+        Tip.Show(Text, Me, P.X + 12, P.Y + 12)
     End Sub
 
     Private Function AreaAt(X As Integer, Y As Integer) As Hashtable
@@ -68,7 +70,7 @@ Public Class WinChartViewer
         Dim Area = AreaAt(e.X, e.Y)
         If Area Is CurrentArea Then Exit Sub
         If CurrentArea IsNot Nothing Then
-            Tip.SetToolTip(Me, Nothing)
+            Tip.Hide(Me)
             RaiseEvent MouseLeaveHotSpot(Me, New WinHotSpotEventArgs(CurrentArea, e))
         End If
         CurrentArea = Area
