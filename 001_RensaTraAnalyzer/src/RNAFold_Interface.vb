@@ -115,10 +115,25 @@ Partial Public Class RNAFold
         Write_ImputFile(EntryList, FoldModule, ReadPostScript)
 
         Dim Args As String = Get_Module_Arguments(FoldModule)
+        Dim OutText As String = RunModule(Get_Module_Path(FoldModule), Split(Args, "<")(0).Trim, HomeDirectory, "RF_In.txt")
+        ReqTime = Now - StartTime
+        If IsNothing(OutText) Then Exit Sub
+        If Args.Contains(">RF_Out.txt") Then File.WriteAllText(Path.Combine(HomeDirectory, "RF_Out.txt"), OutText)
+
+        If Read_OutputFile(EntryList, FoldModule, ReadPostScript) Then
+            EntryList.AnalysisOK = EntryList.TrueForAll(Function(E) E.FoldResults.Count > 0)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Starts ModulePath in WorkDir with Arguments, feeds it InputFile from WorkDir on standard
+    ''' input and returns what it wrote to standard output, or Nothing when it cannot be started.
+    ''' </summary>
+    Public Shared Function RunModule(ModulePath As String, Arguments As String, WorkDir As String, InputFile As String) As String
         Dim P As New Process
-        P.StartInfo.FileName = Get_Module_Path(FoldModule)
-        P.StartInfo.Arguments = Split(Args, "<")(0).Trim
-        P.StartInfo.WorkingDirectory = HomeDirectory
+        P.StartInfo.FileName = ModulePath
+        P.StartInfo.Arguments = Arguments
+        P.StartInfo.WorkingDirectory = WorkDir
         P.StartInfo.UseShellExecute = False
         P.StartInfo.CreateNoWindow = True
         P.StartInfo.RedirectStandardInput = True
@@ -126,20 +141,14 @@ Partial Public Class RNAFold
         Try
             P.Start()
         Catch ex As Exception
-            ReqTime = Now - StartTime
-            Exit Sub
+            Return Nothing
         End Try
         Dim OutText = P.StandardOutput.ReadToEndAsync()
-        P.StandardInput.Write(File.ReadAllText(Path.Combine(HomeDirectory, "RF_In.txt")))
+        P.StandardInput.Write(File.ReadAllText(Path.Combine(WorkDir, InputFile)))
         P.StandardInput.Close()
         P.WaitForExit()
-        If Args.Contains(">RF_Out.txt") Then File.WriteAllText(Path.Combine(HomeDirectory, "RF_Out.txt"), OutText.Result)
-        ReqTime = Now - StartTime
-
-        If Read_OutputFile(EntryList, FoldModule, ReadPostScript) Then
-            EntryList.AnalysisOK = EntryList.TrueForAll(Function(E) E.FoldResults.Count > 0)
-        End If
-    End Sub
+        Return OutText.Result
+    End Function
 
     Public Sub Analyze(FoldModule As Executable, ReadPostScript As Boolean, noLP As Boolean, ExecMode As ExecutionMode)
 

@@ -111,20 +111,8 @@ Public Class RNAFolderClass
         Dir_Temp_Prepare()
         File_In_Write()
         Dim Args As String = File_Bat_GetText()
-        Dim P As New System.Diagnostics.Process
-        P.StartInfo.FileName = Dir_Temp_GetModulePath()
-        P.StartInfo.Arguments = Split(Split(Args, "<")(0), " ", 2)(1).Trim
-        P.StartInfo.WorkingDirectory = Dir_Temp
-        P.StartInfo.UseShellExecute = False
-        P.StartInfo.CreateNoWindow = True
-        P.StartInfo.RedirectStandardInput = True
-        P.StartInfo.RedirectStandardOutput = True
-        P.Start()
-        Dim OutText = P.StandardOutput.ReadToEndAsync()
-        P.StandardInput.Write(System.IO.File.ReadAllText(System.IO.Path.Combine(Dir_Temp, "RF_In.txt")))
-        P.StandardInput.Close()
-        P.WaitForExit()
-        If Args.Contains(">RF_Out.txt") Then System.IO.File.WriteAllText(System.IO.Path.Combine(Dir_Temp, "RF_Out.txt"), OutText.Result)
+        Dim OutText As String = RensaTra_Analyzer.RNAFold.RunModule(Dir_Temp_GetModulePath(), Split(Split(Args, "<")(0), " ", 2)(1).Trim, Dir_Temp, "RF_In.txt")
+        If Args.Contains(">RF_Out.txt") Then System.IO.File.WriteAllText(System.IO.Path.Combine(Dir_Temp, "RF_Out.txt"), OutText)
         ReqTime = Now - StartTime
         File_Out_Read()
     End Sub
