@@ -100,6 +100,27 @@ Public Class MicroarrayTests
     End Sub
 
     <Fact>
+    Public Sub ImportAndReadDialogsTakeTheirColumnsFromTheFile()
+        Dim Res = Path.Combine(NewTempDir(), "scan.txt")
+        File.WriteAllLines(Res, {"Type=plain", "ID" & vbTab & "Ch A" & vbTab & "Ch B"})
+        ' A header on the last line read still gives its columns.
+        Using Imp As New Form_ArrayImport With {.ResultsFile = Res}
+            Imp.Show()
+            Imp.NumericUpDown_HeaderLine.Value = 2
+            Assert.Equal({"ID", "Ch A", "Ch B"}, Imp.CheckedListBox_Identifiers.Items.Cast(Of String))
+        End Using
+        ' Columns that are not GenePix-named are not picked, so Go waits for the user's choices.
+        Using Rd As New Form_ArrayRead With {.ResultsFile = Res, .ID_Names = {"ID", "Ch A", "Ch B"}, .ID_Indices = {0, 1, 2}}
+            Rd.Show()
+            Assert.False(Rd.Button_Go.Enabled)
+            Rd.ComboBox_NameID.SelectedIndex = 0
+            Rd.ComboBox_Channel1ID.SelectedIndex = 1
+            Rd.ComboBox_Channel2ID.SelectedIndex = 0
+            Assert.True(Rd.Button_Go.Enabled)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AverageGivesMeanMedianAndMode()
         Dim Values As Decimal() = {7, 2, 9, 2, 5, 3}
         Assert.Equal(4.666667D, Math.Round(Mathematical.Average(Values, Mathematical.AverageType.Mean), 6))
