@@ -93,8 +93,7 @@ Public Module TestHelpers
 
     ''' <summary>
     ''' Answers a file dialog as a user does, typing FilePath (Nothing keeps the offered name)
-    ''' and clicking Open or Save. Other
-    ''' dialogs get OK.
+    ''' and clicking Open or Save. Other dialogs get OK.
     ''' </summary>
     Public Function TypeFileName(FilePath As String) As Func(Of Form, DialogResult)
         Return Function(F)

@@ -106,14 +106,23 @@ Public Class XYChart
         Next
     End Sub
 
+    ''' <summary>Draws the lines of Z order 0 (Behind) or those of any other order.</summary>
+    Private Sub DrawLines(G As Graphics, Behind As Boolean)
+        For Each L In Lines
+            If (L.ZOrder = 0) = Behind Then
+                Using P As New Pen(Color.FromArgb(L.Color))
+                    G.DrawLine(P, L.X1, L.Y1, L.X2, L.Y2)
+                End Using
+            End If
+        Next
+    End Sub
+
     Public Function makeImage() As Image
         Dim Img As New Bitmap(Width, Height, Imaging.PixelFormat.Format32bppArgb)
         Using G = Graphics.FromImage(Img)
             G.Clear(Color.White)
             G.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
-            For Each L In Lines.OrderBy(Function(Ln) Ln.ZOrder)
-                If L.ZOrder = 0 Then G.DrawLine(New Pen(Color.FromArgb(L.Color)), L.X1, L.Y1, L.X2, L.Y2)
-            Next
+            DrawLines(G, True)
             G.DrawRectangle(Pens.Gray, PlotX, PlotY, PlotWidth, PlotHeight)
             G.DrawLine(New Pen(Color.Black, YAxisVal.Width), PlotX, PlotY, PlotX, PlotY + PlotHeight)
             G.DrawLine(New Pen(Color.Black, XAxisVal.Width), PlotX, PlotY + PlotHeight, PlotX + PlotWidth, PlotY + PlotHeight)
@@ -133,9 +142,7 @@ Public Class XYChart
                               End If
                           End Using
                       End Sub)
-            For Each L In Lines
-                If L.ZOrder <> 0 Then G.DrawLine(New Pen(Color.FromArgb(L.Color)), L.X1, L.Y1, L.X2, L.Y2)
-            Next
+            DrawLines(G, False)
             Using F As New Font(FontFamily.GenericSansSerif, 7)
                 G.DrawString("Unregistered chart stand-in", F, Brushes.Gray, 2, Height - 12)
             End Using
