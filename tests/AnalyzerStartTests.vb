@@ -42,6 +42,24 @@ Public Class AnalyzerStartTests
     End Sub
 
     <Fact>
+    Public Sub MoveToTopAndBottomMoveTheJobsAndNumberTheRowsAnew()
+        Using F = StartAnalyzer()
+            QueueJobs(F, {"/data/1.fasta", "/data/2.fasta", "/data/3.fasta", "/data/4.fasta"})
+            Dim Order = Function() String.Join(" ", VMA.Jobs.Cast(Of Job).Select(Function(J) Path.GetFileNameWithoutExtension(J.InpFilePath.Value)))
+            Dim Numbers = Function() String.Join(" ", F.ListView1.Items.Cast(Of ListViewItem).Select(Function(I) I.Text))
+            F.ListView1.Items(2).Selected = True
+            F.CMI_MoveTop.PerformClick()
+            Assert.Equal("3 1 2 4", Order())
+            Assert.Equal("1 2 3 4", Numbers())
+            F.ListView1.SelectedItems.Clear()
+            F.ListView1.Items(1).Selected = True
+            F.CMI_MoveBottom.PerformClick()
+            Assert.Equal("3 2 4 1", Order())
+            Assert.Equal("1 2 3 4", Numbers())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub SettingsApplyWritesTheFileThatTheNextStartReads()
         Dim Saved = File.ReadAllText(SettProc_CurrPath)
         Try

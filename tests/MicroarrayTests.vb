@@ -9,8 +9,11 @@ Public Class MicroarrayTests
         Return DialogResult.None
     End Function
 
-    ''' <summary>Designs with two replicates, 5' and 3' linkers and no controls; returns the probe file's lines and the count shown.</summary>
-    Private Shared Function Design(F As VallaLor.Form1, Target As String, ByRef Shown As String) As String()
+    ''' <summary>
+    ''' Designs with two replicates, 5' and 3' linkers and no controls, then Change; returns the probe
+    ''' file's lines and the count shown.
+    ''' </summary>
+    Private Shared Function Design(F As VallaLor.Form1, Target As String, ByRef Shown As String, Optional Change As Action(Of Form_ArrayOligos) = Nothing) As String()
         Dim Count As String = Nothing
         AnswerDialogs(Sub() F.MM_Tools_MicroArrayDesign.PerformClick(),
                       Function(D)
@@ -21,6 +24,7 @@ Public Class MicroarrayTests
                           Frm.NumericUpDown_mirOligoRepCount.Value = 2
                           Frm.CheckBox_Linker5.Checked = True : Frm.TextBox_Linker5.Text = "AAAAA"
                           Frm.CheckBox_Linker3.Checked = True : Frm.TextBox_Linker3.Text = "CCCCC"
+                          If Change IsNot Nothing Then Change(Frm)
                           Count = Frm.Label_OligoCount.Text
                           Return ClickLater(D, Frm.Button_Go)
                       End Function)
@@ -54,6 +58,33 @@ Public Class MicroarrayTests
                     Dim At As Integer = Seq.IndexOf(OnForward) + 1
                     Assert.InRange(At, CInt(HP.StartPos_Abs) - 30, CInt(HP.EndPos_Abs))
                 Next
+            Next
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub FivePrimeFlanksLieOnTheFivePrimeProbesSideOfDirectAndReverseHairpins()
+        Using F = StartVallaLor()
+            OpenMir(F)
+            Dim Shown As String = Nothing
+            Dim Lines = Design(F, Path.Combine(NewTempDir(), "probes.txt"), Shown,
+                               Sub(Frm)
+                                   Frm.CheckBox_Flanking.Checked = True
+                                   Frm.CheckBox_Flanking3p.Checked = False
+                               End Sub)
+            Assert.DoesNotContain(Lines, Function(L) L.Contains("_3pFl"))
+            Dim Seq = F.RensaTraFile.Sequence.ToUpper
+            ' A probe's place on the forward strand, where a direct hairpin's probes are reverse complements.
+            Dim At = Function(HP As VallaLor.RensaTraFile.Hairpin, Suffix As String) As Integer
+                         Dim Probe = Lines.Single(Function(L) L.StartsWith(HP.Name & Suffix & vbTab)).Split(vbTab)(1)
+                         Dim Core = Probe.Substring(5, Probe.Length - 10)
+                         Return Seq.IndexOf(UCase(If(HP.Orientation = 0, RevCompSeq(Core), Core)))
+                     End Function
+            Dim Flanked = F.RensaTraFile.FiltHairpins.Where(Function(HP) Lines.Any(Function(L) L.StartsWith(HP.Name & "_5pFl"))).ToList
+            Assert.Contains(Flanked, Function(HP) HP.Orientation = 1)
+            For Each HP In Flanked
+                ' Upstream of a direct hairpin's 5p probe, downstream of a reverse one's.
+                Assert.True((At(HP, "_5pFl") < At(HP, "_5p_R1")) = (HP.Orientation = 0), HP.Name)
             Next
         End Using
     End Sub

@@ -239,7 +239,12 @@ Public Class VallaLorJobTests
             F.MM_Help_HelpFile.PerformClick()
             Dim Help = Application.OpenForms.OfType(Of Form_Info).Last
             Assert.Equal(File.ReadAllText(Path.Combine(ExeDir, "ProgFiles", "Help.txt")), Help.TextBox_Info.Text)
-            Help.Close()
+            ' OK closes the modeless help window; Form_Info shown as a dialog still returns OK.
+            Help.Button_OK.PerformClick()
+            Assert.True(Help.IsDisposed)
+            Dim Res As DialogResult
+            AnswerDialogs(Sub() Res = New Form_Info().ShowDialog(), TypeInto(""))
+            Assert.Equal(DialogResult.OK, Res)
             Dim Msgs = AnswerDialogs(Sub() F.MM_Help_About.PerformClick())
             Assert.Contains(Msgs, Function(M) M.StartsWith("About VallaLor") AndAlso M.Contains(File.ReadAllText(Path.Combine(ExeDir, "ProgFiles", "About.txt")).Trim))
         End Using

@@ -1062,9 +1062,9 @@ Nxtfile:
 
         ListView1.Items(InsPos).EnsureVisible()
 
-        SetLVNumbers()
-
         ListView1.EndUpdate()
+
+        SetLVNumbers()
 
     End Sub
     Private Sub CMI_MoveTop_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CMI_MoveTop.Click

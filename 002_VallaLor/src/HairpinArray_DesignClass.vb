@@ -772,8 +772,8 @@ Public Class HairpinArray_DesignClass
                 Probe2 = PSP.Probe5p
                 If Settings.Controls.Flanking.Use Then
 
-                    If Settings.Controls.Flanking.Use3p Then Fl3Count = Settings.Controls.Flanking.Count
-                    If Settings.Controls.Flanking.Use5p Then Fl5Count = Settings.Controls.Flanking.Count
+                    If Settings.Controls.Flanking.Use3p Then Fl5Count = Settings.Controls.Flanking.Count
+                    If Settings.Controls.Flanking.Use5p Then Fl3Count = Settings.Controls.Flanking.Count
 
 
                 End If
