@@ -32,6 +32,14 @@ Public Class MicroarrayTests
         Return File.ReadAllLines(Target)
     End Function
 
+    ''' <summary>
+    ''' Where a probe's core lies on the forward strand Seq, from 0: probes of a direct hairpin are its
+    ''' reverse complement, those of a reverse one read the forward strand.
+    ''' </summary>
+    Private Shared Function ForwardIndex(Seq As String, Core As String, Orientation As Integer) As Integer
+        Return Seq.IndexOf(UCase(If(Orientation = 0, RevCompSeq(Core), Core)))
+    End Function
+
     <Fact>
     Public Sub DesignWritesTheCountedProbesNamedAndTakenFromTheHairpins()
         Using F = StartVallaLor()
@@ -52,10 +60,8 @@ Public Class MicroarrayTests
                     Assert.EndsWith("CCCCC", Probe)
                     Dim Core = Probe.Substring(5, Probe.Length - 10)
                     Assert.Equal(30, Core.Length)
-                    ' Probes of a direct hairpin are its reverse complement, those of a reverse one read the forward strand;
-                    ' measured from the loop, a probe may reach past the hairpin's start.
-                    Dim OnForward As String = UCase(If(HP.Orientation = 0, RevCompSeq(Core), Core))
-                    Dim At As Integer = Seq.IndexOf(OnForward) + 1
+                    ' Measured from the loop, a probe may reach past the hairpin's start.
+                    Dim At As Integer = ForwardIndex(Seq, Core, HP.Orientation) + 1
                     Assert.InRange(At, CInt(HP.StartPos_Abs) - 30, CInt(HP.EndPos_Abs))
                 Next
             Next
@@ -74,11 +80,9 @@ Public Class MicroarrayTests
                                End Sub)
             Assert.DoesNotContain(Lines, Function(L) L.Contains("_3pFl"))
             Dim Seq = F.RensaTraFile.Sequence.ToUpper
-            ' A probe's place on the forward strand, where a direct hairpin's probes are reverse complements.
             Dim At = Function(HP As VallaLor.RensaTraFile.Hairpin, Suffix As String) As Integer
                          Dim Probe = Lines.Single(Function(L) L.StartsWith(HP.Name & Suffix & vbTab)).Split(vbTab)(1)
-                         Dim Core = Probe.Substring(5, Probe.Length - 10)
-                         Return Seq.IndexOf(UCase(If(HP.Orientation = 0, RevCompSeq(Core), Core)))
+                         Return ForwardIndex(Seq, Probe.Substring(5, Probe.Length - 10), HP.Orientation)
                      End Function
             Dim Flanked = F.RensaTraFile.FiltHairpins.Where(Function(HP) Lines.Any(Function(L) L.StartsWith(HP.Name & "_5pFl"))).ToList
             Assert.Contains(Flanked, Function(HP) HP.Orientation = 1)
