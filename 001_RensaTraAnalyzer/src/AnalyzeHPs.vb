@@ -23,7 +23,8 @@ Module AnalyzeHPs
         Dim ChangedHp(,) As Object
         If Internal Then
             ' Each pass takes the first "(" at or after P, its partner, the last ")" before
-            ' that partner, and the next "(". P moves on by one character per pass.
+            ' that partner, and the next "(". P moves on by one character per pass until
+            ' the window is set, when it moves just past that "(".
             Do
                 HP = InStr(P, Str, "(")
                 If HP = 0 Then Exit Function
@@ -38,7 +39,7 @@ Module AnalyzeHPs
                 ' The next pair does not close at the last ")" before HPEnd, so the search
                 ' window ends just before HPEnd.
                 If NextEnd <> L Then
-                    P += 1
+                    P = HP + 1
                     T = HPEnd - 1
                     Exit Do
                 End If
@@ -143,19 +144,20 @@ Module AnalyzeHPs
             If HPEnd = 0 Then Exit Do
             N += 1
             ReDim Preserve AddHP(2, N - 1)
-            AddHP(0, N - 1) = HP
-            AddHP(1, N - 1) = HPEnd
+            AddHP(0, N - 1) = HP + Startpos - 1
+            AddHP(1, N - 1) = HPEnd + Startpos - 1
             AddHP(2, N - 1) = ""
             P = HPEnd + 1
         Loop
         Dim tmp As Object
         Dim i0 As Integer, j0 As Integer
         Dim ChangedHp(,) As Object
-        If N > 0 Then Array.Copy(AddHP, AllHP, N)
+        If N > 0 Then AllHP = AddHP.Clone()
         For i0 = 1 To N
             P = AddHP(0, i0 - 1) + 1
             T = AddHP(1, i0 - 1) - 1
             Str = Mid(FoldStr, P, T - P + 1)
+            P = 1
             Do
                 HP = InStr(P, Str, "(")
                 If HP = 0 Then Exit Do
@@ -169,6 +171,7 @@ Module AnalyzeHPs
                 If NextEnd = 0 Then Exit Do
                 If NextEnd <> L Then
                     SubHPs = FindHPs2(FoldStr, NextHP, NextEnd)
+                    Exit Do
                 Else
                     P = HP + 1
                 End If
@@ -187,7 +190,7 @@ Module AnalyzeHPs
                 NextEnd = FindPartner(NextHP, Str)
                 If NextEnd = 0 Then Exit Function
                 If NextEnd <> L Then
-                    P += 1
+                    P = HP + 1
                     T = HPEnd - 1
                     Exit Do
                 End If
@@ -287,7 +290,7 @@ Module AnalyzeHPs
                 NextEnd = FindPartner(NextHP, Str)
                 If NextEnd = 0 Then Exit Function
                 If NextEnd <> L Then
-                    P += 1
+                    P = HP + 1
                     T = HPEnd - 1
                     Exit Do
                 End If
