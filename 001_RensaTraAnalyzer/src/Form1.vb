@@ -37,8 +37,8 @@ Public Class Form1
     Public TCnt = 0
 
     Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        ' Go runs on TP1 and updates controls through SetState directly, so cross-thread checks
-        ' are turned off.
+        ' Go runs on TP1 and passes SetState to the UI thread through Invoke. Cross-thread checks
+        ' are turned off for the processing it starts.
         Control.CheckForIllegalCrossThreadCalls = False
 
 
@@ -384,6 +384,8 @@ Nxtfile:
     ''' </summary>
     Public Sub CB_MoveItem(ByVal LV As ListView, ByVal Mup As Boolean)
 
+        If LV.SelectedIndices.Count = 0 Then Exit Sub
+
         LV.BeginUpdate()
 
         Dim LVItem As ListViewItem
@@ -678,8 +680,8 @@ Nxtfile:
 
     ''' <summary>
     ''' Clears the progress display and marks every row whose status is not New, Done or Error as
-    ''' Aborted. It then enables or disables controls for SState (0 idle, otherwise running). It is
-    ''' also called from the worker thread.
+    ''' Aborted. It then enables or disables controls for SState (0 idle, otherwise running). The
+    ''' worker thread runs it on the UI thread through Invoke.
     ''' </summary>
     Public Sub SetState()
         If InvokeRequired Then Invoke(New MethodInvoker(AddressOf SetState)) : Exit Sub
@@ -918,6 +920,10 @@ Nxtfile:
     ''' ignored.
     ''' </summary>
     Private Sub Form1_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
+        ' A copy that closes during load never became the main form, so it leaves the saved list
+        ' and temporary files alone.
+        If MainForm IsNot Me Then Exit Sub
+
         WriteListFile(LastListFile)
 
 
@@ -1333,18 +1339,11 @@ Nxtfile:
                 ' under every name, e.g. MD3_R1 and MD3_S1.
                 a = 0
                 b = 0
-                Dim clipst As String
                 ' Only hairpins after h1 are compared with it, so the order of the hairpin list
                 ' decides which hairpin becomes the master.
                 For j = i + 1 To NV.Hairpins.GetUpperBound(0)
 
                     h2 = NV.Hairpins(j)
-
-                    If h1.Number = 5554 AndAlso h2.Number = 5559 Then
-                        clipst = h1.FoldString & vbCrLf & h2.FoldString & vbCrLf & vbCrLf & h1.SubComp_FoldStr & vbCrLf & h2.SubComp_FoldStr
-                        Clipboard.SetDataObject(clipst)
-
-                    End If
 
                     If h1.RefScore < NV.Properties.MinRScore Then
                         Continue For
@@ -1516,16 +1515,9 @@ nHP2:
                 ' under every name.
                 a = 0
                 b = 0
-                Dim clipst As String
                 For j = i + 1 To NV.Hairpins.GetUpperBound(0)
 
                     h2 = NV.Hairpins(j)
-
-                    If h1.Number = 5554 AndAlso h2.Number = 5559 Then
-                        clipst = h1.FoldString & vbCrLf & h2.FoldString & vbCrLf & vbCrLf & h1.SubComp_FoldStr & vbCrLf & h2.SubComp_FoldStr
-                        Clipboard.SetDataObject(clipst)
-
-                    End If
 
                     If h1.RefScore < NV.Properties.MinRScore Then
                         Continue For
