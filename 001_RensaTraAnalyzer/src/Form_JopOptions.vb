@@ -6,6 +6,7 @@ Public Class Form_JopOptions
 
     Public JobIni As Boolean
     Public MyJoblist As ArrayList 'List of jobs to edit options
+    Private NewOutPath As String 'Output path chosen in the save dialog, applied on Ok
 
     Public Sub New()
         InitializeComponent()
@@ -86,21 +87,25 @@ Public Class Form_JopOptions
 
         Next
 
+        If NewOutPath <> "" Then
+            CType(MyJoblist.Item(0), Job).OutFilePath.Value = NewOutPath
+        End If
+
         Dim jl As ArrayList = MyJoblist
     End Sub
 
     Private Sub SetControls(ByVal j As Job, Optional ByVal SetStatus As Boolean = True)
         'Showing indeterminate state is very confusing
-        If j.Status.Value > 1 Then
-            ' The status combo holds only New (0) and Done (1). This writes 0 into the job itself,
-            ' even if the dialog is later cancelled.
-            j.Status.Value = 0
+        Dim iStatus As Integer = CInt(j.Status.Value)
+        If iStatus > 1 Then
+            ' The status combo holds only New (0) and Done (1), so other states are shown as New.
+            iStatus = 0
         End If
 
         ' set status to new or completed
         If SetStatus Then
             ' Load Defaults passes False so the current status is kept.
-            CBo_Status.SelectedIndex = CInt(j.Status.Value)
+            CBo_Status.SelectedIndex = iStatus
         End If
 
         CBo_Conf.SelectedIndex = CInt(j.Config.Value)
@@ -168,12 +173,12 @@ Public Class Form_JopOptions
         Dim tmp As String
         Dim j As Job = CType(MyJoblist.Item(0), Job)
         tmp = CStr(j.OutFilePath.Value)
-        SaveFileDialog1.InitialDirectory = tmp
+        SaveFileDialog1.InitialDirectory = Path.GetDirectoryName(tmp)
         SaveFileDialog1.FileName = Path.GetFileName(tmp)
         If SaveFileDialog1.ShowDialog = DialogResult.OK Then
-            ' The new path goes into the first job at once, so Cancel does not undo it.
-            j.OutFilePath.Value = SaveFileDialog1.FileName
-            Label_OutpFile.Text = CStr(j.OutFilePath.Value)
+            ' The new path is kept here and written to the first job only when Ok is pressed.
+            NewOutPath = SaveFileDialog1.FileName
+            Label_OutpFile.Text = NewOutPath
         End If
     End Sub
 
