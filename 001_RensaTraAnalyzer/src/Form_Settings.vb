@@ -12,7 +12,7 @@ Public Class Form_Settings
         ' size, and refocuses with the text selected for retyping.
         If IsNumeric(TB_BatchSize.Text) = False OrElse Val(TB_BatchSize.Text) < 1 OrElse Val(TB_BatchSize.Text) > 100 Then
             MsgBox("Invalid Entry: Value must be numeric and between 10 and 100")
-            TB_BatchSize.Text = Set_BatchSize
+            TB_BatchSize.Text = IIf(Set_BatchSize = 0, 20, Set_BatchSize)
             TB_BatchSize.Focus()
             TB_BatchSize.Select(0, TB_BatchSize.Text.Length)
         End If
