@@ -92,6 +92,7 @@ Public Class HairpinFile
         End If
         NewHP.StatSettings = StatSettings
         Hairpins(UBound(Hairpins)) = NewHP
+        Statistics_Val = Nothing
         Return Hairpins(UBound(Hairpins))
     End Function
 
@@ -618,7 +619,7 @@ Public Class HairpinFile
                 Dim BulgeL() As Bulge
                 Dim BulgeCount As Integer
                 For Each HPBulge As Bulge In ParentHP.Bulges
-                    If HPBulge.LOpen <= MirStemStart AndAlso HPBulge.RClose >= MirStemEnd _
+                    If HPBulge.LOpen >= MirStemStart AndAlso HPBulge.RClose <= MirStemEnd _
                         AndAlso HPBulge.LClose <= MirStemApexOpen AndAlso HPBulge.ROpen >= MirStemApexClose Then
                         BulgeCount += 1
                         If IsNothing(BulgeL) Then
@@ -818,11 +819,12 @@ Public Class HairpinFile
                     TmpHP.FoldString = ParentHP.FoldString
                 End If
                 TmpHP.Sequence = ParentHP.Sequence
-                ' A multi-branch string is replaced by the parent's masked fold string. Masking
-                ' keeps the length, so positions still match the sequence.
+                ' A multi-branch string is replaced by the parent's masked fold string when one is
+                ' found. Masking keeps the length, so positions still match the sequence.
                 If TmpHP.FoldStrIsAbs = False Then
                     'Returns the absolute Fold String with the outermost regions outside the outtermost hairpins masked
-                    TmpHP.FoldString = ParentHP.GetAbsFoldStr(0, 0, 0, False)
+                    Dim tmpAbsStr = ParentHP.GetAbsFoldStr(0, 0, 0, False)
+                    If IsNothing(tmpAbsStr) = False Then TmpHP.FoldString = tmpAbsStr
                 End If
                 ' A SizeLimMode of 0 turns sizing off. Values 1 to 4 select SizeFoldStr modes 0 to
                 ' 3, hence the -1. Untrimmed sizing masks with dots, so the length stays equal to
@@ -926,8 +928,8 @@ Public Class HairpinFile
                 Return Math.Abs(50 - ApexPosPerc())
             End Function
             Public Function ApexPosPerc() As Integer
-                ' Left arm 6 and right arm 6 give 700/13, rounded to 54, so ApexPosAssym is 4.
-                Return Math.Round(100 * ((StatHP_LeftArmSize() + 1) / (StatHP_LeftArmSize() + StatHP_RightArmSize() + 1)), 0)
+                ' Left arm 6 and right arm 6 give 600/12, so 50, and ApexPosAssym is 0.
+                Return Math.Round(100 * (StatHP_LeftArmSize() / (StatHP_LeftArmSize() + StatHP_RightArmSize())), 0)
             End Function
             Public Function ArmAssym() As Integer
                 ' Example: arms of 8 and 4 give 33.
@@ -1432,8 +1434,10 @@ Public Class HairpinFile
             ElseIf Sizemode = 1 Then
                 If End1 - Start1 + 1 - ApexSize > MaxLen Then GoTo GetOut
             ElseIf (Sizemode = 2 OrElse Sizemode = 3) Then
-                ' In modes 2 and 3 the seed is rejected only when both arms exceed MaxLen.
-                If (Apex1 - Start1 + 1 > MaxLen AndAlso End1 - Apex2 + 1 > MaxLen) Then
+                ' In mode 2 the seed is rejected when either arm exceeds MaxLen; in mode 3 only
+                ' when both arms exceed it.
+                If (Sizemode = 2 AndAlso (Apex1 - Start1 + 1 > MaxLen OrElse End1 - Apex2 + 1 > MaxLen)) _
+                    OrElse (Apex1 - Start1 + 1 > MaxLen AndAlso End1 - Apex2 + 1 > MaxLen) Then
                     GoTo GetOut
                 End If
             End If
@@ -1643,6 +1647,8 @@ GetOut:
                                     Exit For
                                 End If
                             Next nHP
+                            ' No hairpin holds all MIRs.
+                            If IsNothing(TmpHPOri) = True Then Return Nothing
                             'The mir region is contained by the hairpin selected from the list... however
                             'there may be another hairpin containing that hairpin selected from the list... we have to disregard that situation
                             'Therefore we will see if a larger, chronologically acceptable hairpin structure also contains the region...
