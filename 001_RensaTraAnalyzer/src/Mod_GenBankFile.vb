@@ -24,7 +24,7 @@ Module Mod_GenBankFile
         ' Reading stops at ORIGIN, where sequence data begins.
         Do While (Not Line Is Nothing) AndAlso (Left(Line, 6) <> "ORIGIN")
             LTmp = UCase(Trim(Left(Line, LeftMarg)))
-            Second = Mid(Line, LeftMarg + 1, Len(Line) - LeftMarg)
+            Second = Mid(Line, LeftMarg + 1)
             If LTmp <> "" Then
                 ' A second keyword ends the block and is kept in Line for the caller.
                 If RetArr(0) <> "" Then
@@ -70,7 +70,7 @@ Module Mod_GenBankFile
         Dim SSt, SEd As Object
         Do While (Not Line Is Nothing) AndAlso (Left(Line, 6) <> "ORIGIN")
             LTmp = UCase(Trim(Left(Line, LeftMarg)))
-            Second = Mid(Line, LeftMarg + 1, Len(Line) - LeftMarg)
+            Second = Mid(Line, LeftMarg + 1)
             If LTmp <> "" Then
                 AFeat.Type = LTmp
                 ' Any "complement" in the location sets reverse orientation (1).
@@ -79,6 +79,13 @@ Module Mod_GenBankFile
                 Else
                     AFeat.Orientation = 0
                 End If
+                ' Location continuation lines are joined; Line is left at the next unread line.
+                Line = SR.ReadLine
+                Do While (Not Line Is Nothing) AndAlso (Left(Line, 6) <> "ORIGIN")
+                    If Trim(Left(Line, LeftMarg)) <> "" OrElse Left(Mid(Line, LeftMarg + 1), 1) = "/" Then Exit Do
+                    Second &= Trim(Mid(Line, LeftMarg + 1))
+                    Line = SR.ReadLine
+                Loop
                 AFeat.LocStr = Second
                 ' Operators and partial markers are stripped, so
                 ' "complement(join(<1..50,60..>90))" gives segments 1-50 and 60-90.
@@ -105,11 +112,11 @@ Module Mod_GenBankFile
         'Feature details
         If AFeat.Type <> "" Then
 
-            Line = SR.ReadLine
+            ' Line already holds the first line after the location.
             Do While (Not Line Is Nothing) AndAlso (Left(Line, 6) <> "ORIGIN")
 
                 LTmp = UCase(Trim(Left(Line, LeftMarg)))
-                Second = Mid(Line, LeftMarg + 1, Len(Line) - LeftMarg)
+                Second = Mid(Line, LeftMarg + 1)
 
                 If LTmp = "" Then
                     If Left(Second, 1) = "/" Then
@@ -134,7 +141,7 @@ Module Mod_GenBankFile
                         Do Until IsNothing(Line)
                             If Left(Line, 6) = "ORIGIN" Then Exit Do
                             LTmp = UCase(Trim(Left(Line, LeftMarg)))
-                            Second = Mid(Line, LeftMarg + 1, Len(Line) - LeftMarg)
+                            Second = Mid(Line, LeftMarg + 1)
                             If LTmp <> "" Then Exit Do
                             If Left(Second, 1) = "/" Then Exit Do
                             If InStr(Second, Chr(34)) > 0 Then
