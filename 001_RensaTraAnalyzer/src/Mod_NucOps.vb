@@ -75,6 +75,7 @@ Module Mod_NucOps
         If Left(CLine, 1) = ">" Then
             SeqInFileType = "FASTA"
             CLine = SR.ReadLine
+            GoTo ReadSeqFile_Label10
         ElseIf Left(CLine, 5) = "LOCUS" Then
             SeqInFileType = "GenBank"
         Else
@@ -198,12 +199,13 @@ ReadSeqFile_Label10:
         GBFile.Sequence = FullSeqStr
 
         'ponekad brojka od 'NucNum' odstupa za malu vrijednost (2-3 nukleotida)
-        If GBFile.SeqSize <> NucNum Then MsgBox("sasadsadds")
+        If SeqInFileType = "GenBank" AndAlso GBFile.SeqSize <> NucNum Then MsgBox("sasadsadds")
 
         SR.Close()
         Return GBFile
 
 ReadSeqFile_LabelEND:
+        SR.Close()
     End Function
 
     ''' <summary>
@@ -354,6 +356,7 @@ ReadSeqFile_LabelEND:
         SeqFile_Extract = RetArr
 
 SeqFile_Extract_LabelEND:
+        SR.Close()
     End Function
 
 End Module
