@@ -40,6 +40,7 @@ Module Mod_Var
             CurrArr(I - 1) = Val(Split(CurrLine, vbTab)(1))
             CurrLine = SR1.ReadLine
         Loop
+        SR1.Close()
 
         Return CurrArr
     End Function
