@@ -53,13 +53,17 @@ Partial Public Class RNAFold
 
         ' This builds a line such as "RNAfold.exe -noLP <RF_In.txt >RF_Out.txt". Its names are
         ' relative, so they resolve only when the batch runs from HomeDirectory.
-        Return Me.Get_Module_Name(FoldModule) & Me.Get_Module_Arguments(FoldModule)
+        Return Me.Get_Module_Name(FoldModule) & Me.Get_Module_Arguments(FoldModule, noLP)
     End Function
 
     Public Function Get_Module_Arguments(FoldModule As Executable) As String
+        Return Get_Module_Arguments(FoldModule, Me.noLP)
+    End Function
+
+    Private Function Get_Module_Arguments(FoldModule As Executable, noLP As Boolean) As String
         ' The leading space lets this be appended straight after the exe name. RNAFold and
         ' RNASubopt send output to RF_Out.txt, but RNAEval and RNAPlot only read RF_In.txt. For
-        ' example, RNAFold with the noLP field set gives " -noLP <RF_In.txt >RF_Out.txt".
+        ' example, RNAFold with noLP set gives " -noLP <RF_In.txt >RF_Out.txt".
         Dim BatchTxt As String
 
         If FoldModule = Executable.RNAFold OrElse FoldModule = Executable.RNASubopt Then
@@ -114,7 +118,7 @@ Partial Public Class RNAFold
         CleanDirectory()
         Write_ImputFile(EntryList, FoldModule, ReadPostScript)
 
-        Dim Args As String = Get_Module_Arguments(FoldModule)
+        Dim Args As String = Get_Module_Arguments(FoldModule, noLP)
         Dim OutText As String = RunModule(Get_Module_Path(FoldModule), Split(Args, "<")(0).Trim, HomeDirectory, "RF_In.txt")
         ReqTime = Now - StartTime
         If IsNothing(OutText) Then Exit Sub
