@@ -632,6 +632,8 @@ Public Class RensaTraAnalyzer
                                 ReDim SearchRes(WinEndPos - WinStartPos)
                             End If
                         End If
+                    Else
+                        Throw
                     End If
                 End Try
                 Exit Do
@@ -778,23 +780,23 @@ Public Class RensaTraAnalyzer
 
             ' With BatchSize 0 the batch size adapts between 10 and 200 windows. BatchTimeSpan
             ' holds whole seconds because TotalSeconds was rounded at creation, so 0.6 s counts as
-            ' 1. Seconds is only the seconds component of the span. Examples: under 1 s adds 50, 1
+            ' 1. TotalSeconds covers the whole span, minutes included. Examples: under 1 s adds 50, 1
             ' s adds 20, 2 s adds 10. Exactly 3 s changes nothing. 4 or 5 s subtracts 10, and over
             ' 5 s subtracts 50.
             If Settings.BatchSize = 0 Then
-                If (WinSearchSize < 200) AndAlso (BatchTimeSpan.Seconds < 3) Then
-                    If BatchTimeSpan.Seconds < 1 Then
+                If (WinSearchSize < 200) AndAlso (BatchTimeSpan.TotalSeconds < 3) Then
+                    If BatchTimeSpan.TotalSeconds < 1 Then
                         WinSearchSize += 50
-                    ElseIf BatchTimeSpan.Seconds < 2 Then
+                    ElseIf BatchTimeSpan.TotalSeconds < 2 Then
                         WinSearchSize += 20
                     Else
                         WinSearchSize += 10
                     End If
                     If WinSearchSize > 200 Then WinSearchSize = 200
-                ElseIf (WinSearchSize > 10) AndAlso (BatchTimeSpan.Seconds > 3) Then
-                    If BatchTimeSpan.Seconds > 5 Then
+                ElseIf (WinSearchSize > 10) AndAlso (BatchTimeSpan.TotalSeconds > 3) Then
+                    If BatchTimeSpan.TotalSeconds > 5 Then
                         WinSearchSize -= 50
-                    ElseIf BatchTimeSpan.Seconds > 3 Then
+                    ElseIf BatchTimeSpan.TotalSeconds > 3 Then
                         WinSearchSize -= 10
                     End If
                     If WinSearchSize < 10 Then WinSearchSize = 10
@@ -1001,6 +1003,8 @@ Public Class RensaTraAnalyzer
         Dim PercCF As Single = 100 * CurrJob.Progress.Prog_PercComplete()
         Dim PercTF As Single = 100 * Progress.Prog_PercComplete()
 
+        If Single.IsNaN(PercCF) Then PercCF = 0
+        If Single.IsNaN(PercTF) Then PercTF = 0
         If PercCF > 100 Then PercCF = 100
         If PercTF > 100 Then PercTF = 100
 
