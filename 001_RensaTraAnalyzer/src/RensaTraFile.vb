@@ -322,7 +322,7 @@ Public Class RensaTraFile : Inherits HairpinFile
                 'To avoid having to reorder an entire Hairpin array after startpos has changed, the relative Rank is calculated relative to
                 'its AbsRank. It can take the dimensions of RankAbs + the number of other hairpins in the same cluster.
                 '(RankRel is only valid for one specific Datafield and parameter combination and pre sorted Arrays)
-                If Not IsNothing(RankAbs) AndAlso Not IsNothing(RankRelRnk_Val) Then
+                If Not IsNothing(RankAbs) AndAlso RankRelRnk_Val <> 0 Then
                     ' Example: RankAbs 5 and RankRelRnk 3 give 7; RankRelRnk 1 leaves RankAbs
                     ' unchanged.
                     Return RankAbs + (RankRelRnk_Val) - 1
@@ -663,7 +663,7 @@ Public Class RensaTraFile : Inherits HairpinFile
             Return (CompStr.ToString)
         End Function
         Public Function CompressedFoldString() As String
-            FoldString = CompressedFoldString(FoldString)
+            Return CompressedFoldString(FoldString)
         End Function
 
         ''' <summary>
@@ -740,6 +740,7 @@ Public Class RensaTraFile : Inherits HairpinFile
             Windows(UBound(Windows)) = WindowNum
         End Sub
         Public Function WindowCount() As Integer
+            If IsNothing(Windows_Val) Then Return 0
             WindowCount = UBound(Windows_Val) + 1
         End Function
         Public Function WindowCountAll() As Integer
@@ -1081,6 +1082,7 @@ Public Class RensaTraFile : Inherits HairpinFile
         RensaTraFileName = System.IO.Path.GetFileName(RensaTraFilePath)
     End Function
     Function WindowsCount()
+        If IsNothing(Windows) Then Return 0
         WindowsCount = UBound(Windows) + 1
     End Function
     ''' <summary>
@@ -1237,6 +1239,7 @@ Public Class RensaTraFile : Inherits HairpinFile
             RensaTraFile = New System.IO.StreamReader(RensaTraFilePath)
             LineText = RensaTraFile.ReadLine()
             If Split(LineText, vbTab)(0) <> ">Program Version:" Then
+                RensaTraFile.Close()
                 Exit Sub
             End If
 
@@ -1267,7 +1270,7 @@ Public Class RensaTraFile : Inherits HairpinFile
                         ElseIf Value = "Both" Then
                             Properties.Orientation = 2
                         End If
-                    ElseIf Attrib = ">Configuration:" Then
+                    ElseIf Attrib = ">Configuration:" OrElse Attrib = ">Conformation:" Then
                         If Value = "Linear" Then
                             Properties.Configuration = 0
                         ElseIf Value = "Circular" Then
@@ -1289,7 +1292,7 @@ Public Class RensaTraFile : Inherits HairpinFile
                         Properties.MinBScore = Val(Value)
                     ElseIf Attrib = ">MaxBScore:" Then
                         Properties.MaxBScore = Val(Value)
-                    ElseIf Attrib = ">MinRScore:" Then
+                    ElseIf Attrib = ">MinRScore:" OrElse Attrib = ">MinScore:" Then
                         Properties.MinRScore = Val(Value)
                     ElseIf Attrib = ">MaxRScore:" Then
                         Properties.MaxRScore = Val(Value)
@@ -1306,7 +1309,10 @@ Public Class RensaTraFile : Inherits HairpinFile
 ReadLine:
                 LineText = RensaTraFile.ReadLine
                 ' End of file before ">Hairpins:" leaves hairpins and sequence unread.
-                If IsNothing(LineText) Then Exit Sub
+                If IsNothing(LineText) Then
+                    RensaTraFile.Close()
+                    Exit Sub
+                End If
             Loop
 
             'Read Hairpins
@@ -1424,102 +1430,108 @@ ReadLine2:
 
         'Open File
         RensaTraFile = New System.IO.StreamWriter(RensaTraFilePath)
+        Try
 
-        ' Write Run information
-        RensaTraFile.WriteLine(">Program Version:" + vbTab + CStr(ProgVersion))
-        RensaTraFile.WriteLine(">Scoring Algorithm Version:" + vbTab + CStr(ScorAlgVersion))
-        RensaTraFile.WriteLine(">File:" + vbTab & RensaTraFileName())
-        RensaTraFile.WriteLine(">Source:" + vbTab + SourceFileName)
-        RensaTraFile.WriteLine(">Orientation:" + vbTab + OrientToStr(Properties.Orientation))
-        RensaTraFile.WriteLine(">Conformation:" + vbTab + ConfigFtr)
-        RensaTraFile.WriteLine(">Size:" + vbTab + CStr(Len(Properties.Sequence)))
-        RensaTraFile.WriteLine(">WindowSize:" + vbTab + CStr(Properties.WindowSize))
-        RensaTraFile.WriteLine(">StepSize:" + vbTab + CStr(Properties.StepSize))
-        ' SettValToStr writes 0 as "Any"; reading turns it back into 0 because Val("Any") is 0.
-        RensaTraFile.WriteLine(">MinHPSize:" + vbTab + SettValToStr(Properties.MinHPSize))
-        RensaTraFile.WriteLine(">MaxHPSize:" + vbTab + SettValToStr(Properties.MaxHPSize))
-        RensaTraFile.WriteLine(">MinScore:" + vbTab + SettValToStr(Properties.MinRScore))
-        RensaTraFile.WriteLine(">noLP:" + vbTab + Properties.noLP.ToString)
-        RensaTraFile.WriteLine(">MaxScoreLen:" + vbTab + SettValToStr(Properties.MaxScoreLen))
-        RensaTraFile.WriteLine(">MaxCompRepLen:" + vbTab + SettValToStr(Properties.MaxRepLen))
-        RensaTraFile.WriteLine(">MaxCompSubLen:" + vbTab + SettValToStr(Properties.MaxSubLen))
-        RensaTraFile.WriteLine()
+            ' Write Run information
+            RensaTraFile.WriteLine(">Program Version:" + vbTab + CStr(ProgVersion))
+            RensaTraFile.WriteLine(">Scoring Algorithm Version:" + vbTab + CStr(ScorAlgVersion))
+            RensaTraFile.WriteLine(">File:" + vbTab & RensaTraFileName())
+            RensaTraFile.WriteLine(">Source:" + vbTab + SourceFileName)
+            RensaTraFile.WriteLine(">Orientation:" + vbTab + OrientToStr(Properties.Orientation))
+            RensaTraFile.WriteLine(">Conformation:" + vbTab + ConfigFtr)
+            RensaTraFile.WriteLine(">Size:" + vbTab + CStr(Len(Properties.Sequence)))
+            RensaTraFile.WriteLine(">WindowSize:" + vbTab + CStr(Properties.WindowSize))
+            RensaTraFile.WriteLine(">StepSize:" + vbTab + CStr(Properties.StepSize))
+            ' SettValToStr writes 0 as "Any"; reading turns it back into 0 because Val("Any") is 0.
+            RensaTraFile.WriteLine(">MinHPSize:" + vbTab + SettValToStr(Properties.MinHPSize))
+            RensaTraFile.WriteLine(">MaxHPSize:" + vbTab + SettValToStr(Properties.MaxHPSize))
+            RensaTraFile.WriteLine(">MinScore:" + vbTab + SettValToStr(Properties.MinRScore))
+            RensaTraFile.WriteLine(">MaxRScore:" + vbTab + SettValToStr(Properties.MaxRScore))
+            RensaTraFile.WriteLine(">MinBScore:" + vbTab + SettValToStr(Properties.MinBScore))
+            RensaTraFile.WriteLine(">MaxBScore:" + vbTab + SettValToStr(Properties.MaxBScore))
+            RensaTraFile.WriteLine(">noLP:" + vbTab + Properties.noLP.ToString)
+            RensaTraFile.WriteLine(">MaxScoreLen:" + vbTab + SettValToStr(Properties.MaxScoreLen))
+            RensaTraFile.WriteLine(">MaxCompRepLen:" + vbTab + SettValToStr(Properties.MaxRepLen))
+            RensaTraFile.WriteLine(">MaxCompSubLen:" + vbTab + SettValToStr(Properties.MaxSubLen))
+            RensaTraFile.WriteLine()
 
-        'Write Hairpins
+            'Write Hairpins
 
-        RensaTraFile.WriteLine(">Hairpins:")
-        RensaTraFile.WriteLine(">Number" + vbTab + ">Name" + vbTab + ">Orient" + vbTab + ">Class" + vbTab + ">Master" + vbTab + ">Reps" + vbTab + ">Subs" _
-                           + vbTab + ">Start" + vbTab + ">Size" + vbTab + ">Rscore" + vbTab + ">Bscore" + vbTab + ">Energy" + vbTab + ">Foldstr" _
-                           + vbTab + ">Windows" + vbTab + ">ApexPos")
+            RensaTraFile.WriteLine(">Hairpins:")
+            RensaTraFile.WriteLine(">Number" + vbTab + ">Name" + vbTab + ">Orient" + vbTab + ">Class" + vbTab + ">Master" + vbTab + ">Reps" + vbTab + ">Subs" _
+                               + vbTab + ">Start" + vbTab + ">Size" + vbTab + ">Rscore" + vbTab + ">Bscore" + vbTab + ">Energy" + vbTab + ">Foldstr" _
+                               + vbTab + ">Windows" + vbTab + ">ApexPos")
 
-        If Not IsNothing(Hairpins) Then
-            'Write Hairpins Stored in the RensaTraFile as multilined
-            For Each tHairpinRensaTra In Hairpins
+            If Not IsNothing(Hairpins) Then
+                'Write Hairpins Stored in the RensaTraFile as multilined
+                For Each tHairpinRensaTra In Hairpins
 
-                SubsStr = ""
-                RepsStr = ""
-                WindsStr = ""
+                    SubsStr = ""
+                    RepsStr = ""
+                    WindsStr = ""
 
 
-                If Not IsNothing(tHairpinRensaTra.Sub_HPs) Then
-                    For Each shairpinRensaTra In tHairpinRensaTra.Sub_HPs
-                        If SubsStr <> "" Then SubsStr += ", "
-                        SubsStr += CStr(shairpinRensaTra.Number)
-                    Next
-                End If
-
-                If Not IsNothing(tHairpinRensaTra.Repeat_HPs) Then
-                    For Each QuHairpinRensaTra In tHairpinRensaTra.Repeat_HPs
-                        If RepsStr <> "" Then RepsStr += ", "
-                        RepsStr += CStr(QuHairpinRensaTra.Number)
-                    Next
-                End If
-
-                If Not IsNothing(tHairpinRensaTra.Windows) Then
-                    For Each iwin In tHairpinRensaTra.Windows
-                        If WindsStr <> "" Then WindsStr += ", "
-                        WindsStr += CStr(iwin)
-                    Next
-                End If
-
-                ' Hairpins numbered 0 are left out. Start is written as StartPos_Abs, so a start
-                ' past the sequence end is saved folded back by one length.
-                If tHairpinRensaTra.Number <> 0 Then
-                    If Not CompressFoldstrings Then
-                        formattedfoldstring = tHairpinRensaTra.FoldString
-                    Else
-                        formattedfoldstring = Hairpin.CompressedFoldString(tHairpinRensaTra.FoldString)
-                    End If
-                    If IsNothing(tHairpinRensaTra.Parent) Then
-                        ParentStr = ""
-                    Else
-                        ParentStr = CStr(tHairpinRensaTra.Parent.Number)
+                    If Not IsNothing(tHairpinRensaTra.Sub_HPs) Then
+                        For Each shairpinRensaTra In tHairpinRensaTra.Sub_HPs
+                            If SubsStr <> "" Then SubsStr += ", "
+                            SubsStr += CStr(shairpinRensaTra.Number)
+                        Next
                     End If
 
-                    'Write out HP attributes separated by tabulators in one row
-                    RensaTraFile.WriteLine(CStr(tHairpinRensaTra.Number) & vbTab & tHairpinRensaTra.Name & vbTab & HPOrientToStr(tHairpinRensaTra.Orientation) & vbTab & tHairpinRensaTra.HPClass & vbTab _
-                                       & ParentStr & vbTab & RepsStr & vbTab & SubsStr & vbTab & CStr(tHairpinRensaTra.StartPos_Abs()) _
-                                       & vbTab & CStr(tHairpinRensaTra.Size()) & vbTab & CStr(tHairpinRensaTra.RefScore) & vbTab _
-                                       & CStr(tHairpinRensaTra.BasScore) & vbTab & CStr(tHairpinRensaTra.Energy) & vbTab & formattedfoldstring _
-                                       & vbTab & WindsStr & vbTab & CStr(tHairpinRensaTra.ApexPos()))
+                    If Not IsNothing(tHairpinRensaTra.Repeat_HPs) Then
+                        For Each QuHairpinRensaTra In tHairpinRensaTra.Repeat_HPs
+                            If RepsStr <> "" Then RepsStr += ", "
+                            RepsStr += CStr(QuHairpinRensaTra.Number)
+                        Next
+                    End If
 
-                End If
-            Next
-        End If
+                    If Not IsNothing(tHairpinRensaTra.Windows) Then
+                        For Each iwin In tHairpinRensaTra.Windows
+                            If WindsStr <> "" Then WindsStr += ", "
+                            WindsStr += CStr(iwin)
+                        Next
+                    End If
 
-        RensaTraFile.WriteLine()
-        RensaTraFile.WriteLine(">Sequence:")
-        ' A non-empty SeqOverrideStr is written instead of Properties.Sequence, while the ">Size:"
-        ' line still reports the length of Properties.Sequence.
-        If SeqOverrideStr = "" Then
-            RensaTraFile.WriteLine(Sequence)
-        Else
-            RensaTraFile.WriteLine(SeqOverrideStr)
-        End If
-        RensaTraFile.WriteLine(">End Sequence")
-        ' The last line has no line break.
-        RensaTraFile.Write((">End of File"))
-        RensaTraFile.Close()
+                    ' Hairpins numbered 0 are left out. Start is written as StartPos_Abs, so a start
+                    ' past the sequence end is saved folded back by one length.
+                    If tHairpinRensaTra.Number <> 0 Then
+                        If Not CompressFoldstrings OrElse Hairpin.FoldStringIsCompressed(tHairpinRensaTra.FoldString) Then
+                            formattedfoldstring = tHairpinRensaTra.FoldString
+                        Else
+                            formattedfoldstring = Hairpin.CompressedFoldString(tHairpinRensaTra.FoldString)
+                        End If
+                        If IsNothing(tHairpinRensaTra.Parent) Then
+                            ParentStr = ""
+                        Else
+                            ParentStr = CStr(tHairpinRensaTra.Parent.Number)
+                        End If
+
+                        'Write out HP attributes separated by tabulators in one row
+                        RensaTraFile.WriteLine(CStr(tHairpinRensaTra.Number) & vbTab & tHairpinRensaTra.Name & vbTab & HPOrientToStr(tHairpinRensaTra.Orientation) & vbTab & tHairpinRensaTra.HPClass & vbTab _
+                                           & ParentStr & vbTab & RepsStr & vbTab & SubsStr & vbTab & CStr(tHairpinRensaTra.StartPos_Abs()) _
+                                           & vbTab & CStr(tHairpinRensaTra.Size()) & vbTab & CStr(tHairpinRensaTra.RefScore) & vbTab _
+                                           & CStr(tHairpinRensaTra.BasScore) & vbTab & CStr(tHairpinRensaTra.Energy) & vbTab & formattedfoldstring _
+                                           & vbTab & WindsStr & vbTab & CStr(tHairpinRensaTra.ApexPos()))
+
+                    End If
+                Next
+            End If
+
+            RensaTraFile.WriteLine()
+            RensaTraFile.WriteLine(">Sequence:")
+            ' A non-empty SeqOverrideStr is written instead of Properties.Sequence, while the ">Size:"
+            ' line still reports the length of Properties.Sequence.
+            If SeqOverrideStr = "" Then
+                RensaTraFile.WriteLine(Sequence)
+            Else
+                RensaTraFile.WriteLine(SeqOverrideStr)
+            End If
+            RensaTraFile.WriteLine(">End Sequence")
+            ' The last line has no line break.
+            RensaTraFile.Write((">End of File"))
+        Finally
+            RensaTraFile.Close()
+        End Try
 
     End Sub
 
