@@ -3,7 +3,7 @@ Module RensaTraScoring
     Function CalcHPScores(ByVal HP As RensaTraFile.Hairpin)
 
         ' Returns the base score and the refined score as a two-element array.
-        CalcHPScores = New Object() {CalcBaseScore(HP), CalcRefScore(HP)(0)}
+        CalcHPScores = New Object() {CalcBaseScore(HP), CalcRefScore(HP)}
 
     End Function
 
