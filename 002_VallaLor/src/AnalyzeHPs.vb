@@ -47,7 +47,7 @@ Module AnalyzeHPs
                 ' before inner.
                 If partner <> auxstr Then
 
-                    StartP = StartP + 1
+                    StartP = Bracket + 1
                     EndP = inner - 1
                     Exit Do
                 Else
@@ -192,7 +192,7 @@ Module AnalyzeHPs
         Loop
 
         If auxCount > 0 Then
-            Array.Copy(OUTPUT, AUXOUTPUT, auxCount)
+            AUXOUTPUT = OUTPUT.Clone()
         End If
 
         'This loop gets all hairpins that lie before a round junction, but junctions may overlap 
@@ -204,7 +204,8 @@ Module AnalyzeHPs
             StartP = OUTPUT(0, x - 1) + 1
             EndP = OUTPUT(1, x - 1) - 1
 
-            FoldStrCropped = Mid(FoldStr, CInt(StartP), EndP - StartP + 1)
+            FoldStrCropped = Mid(FoldStr, CInt(StartP) + Startpos - 1, EndP - StartP + 1)
+            StartP = 1
 
             Do
                 Bracket = InStr(CInt(StartP), FoldStrCropped, "(")
@@ -230,6 +231,7 @@ Module AnalyzeHPs
                     Dim FBs = FindHPs2(FoldStr, NextBracket, partner)
                     If IsNothing(FBs) = False Then
                     End If
+                    StartP = partner + 1
 
                 Else
                     StartP = Bracket + 1
@@ -265,7 +267,7 @@ Module AnalyzeHPs
 
                 If partner <> auxstr Then
 
-                    StartP = StartP + 1
+                    StartP = Bracket + 1
                     EndP = inner - 1
                     Exit Do
                 Else
@@ -410,7 +412,7 @@ Module AnalyzeHPs
 
                 If partner <> auxstr Then
 
-                    StartP = StartP + 1
+                    StartP = Bracket + 1
                     EndP = inner - 1
                     Exit Do
                 Else
