@@ -34,8 +34,8 @@ Public Class GenBankFile
     Public Sub SetDate(ByVal SDate As Date)
         Dim MonStr As String = "JANFEBMARAPRMAYJUNJULAUGSEPOCTNOVDEC"
         ' The month picks a 3-letter slice at (Month - 1) * 3 + 1, so month 3 starts at 7.
-        ' PadRight puts padding after the day, so day 5 becomes "5 ".
-        Me.GBDate = (SDate.Day.ToString.PadRight(2) + "-" + Mid(MonStr, (SDate.Month - 1) * 3 + 1, 3) + "-" + SDate.Year.ToString.PadRight(4))
+        ' PadLeft puts a zero before the day, so day 5 becomes "05".
+        Me.GBDate = (SDate.Day.ToString.PadLeft(2, "0"c) + "-" + Mid(MonStr, (SDate.Month - 1) * 3 + 1, 3) + "-" + SDate.Year.ToString.PadRight(4))
     End Sub
     ''' <summary>
     ''' DNA sorts before RNA, and every other type sorts last.
@@ -87,193 +87,196 @@ Public Class GenBankFile
         gb.FilePath = FilePath
         Dim CharCount As Integer = 0
         Dim sgb As New System.IO.StreamReader(FilePath)
-        Dim Xgbsub As GenBankReference
-        Dim Line As String
-        Dim PrevPos As Integer
-        Dim TempStr As String
-        Line = sgb.ReadLine
-        If Left(Line, 5) = CStr("LOCUS") Then
-            'GenBank File Works On
-            gb.Type = En.File.Type.GenBank
-            Dim XL As Integer
-            Dim XNum As Integer
-            Dim Cap2 As String
-            Dim GenBank_Block As Object
-            Dim TempLong As Integer
-            XNum = 0 'Cycles through the items in a gendbank locus line
-            ' Tokens are split on spaces. Token 0 is the name, 1 the length, 3 the molecule, 4 the
-            ' topology and 6 the date, while tokens 2 and 5 are skipped. A missing token leaves
-            ' its field unset.
-            For XL = 6 To Len(Line)
-                If Not Mid(Line, XL, 1) = CStr(" ") Then
-                    Cap2 = ""
-                    ' PrevPos becomes the 0-based column where the locus name begins, and header
-                    ' blocks are read with this offset.
-                    If XNum = 0 Then PrevPos = CInt(XL - 1)
-                    Do While (Not Mid(Line, XL, 1) = CStr(" ") AndAlso XL <= Len(Line))
-                        Cap2 = Cap2 & Mid(Line, XL, 1)
-                        XL = XL + 1
-                    Loop
+        Try
+            Dim Xgbsub As GenBankReference
+            Dim Line As String
+            Dim PrevPos As Integer
+            Dim TempStr As String
+            Line = sgb.ReadLine
+            If Left(Line, 5) = CStr("LOCUS") Then
+                'GenBank File Works On
+                gb.Type = En.File.Type.GenBank
+                Dim XL As Integer
+                Dim XNum As Integer
+                Dim Cap2 As String
+                Dim GenBank_Block As Object
+                Dim TempLong As Integer
+                XNum = 0 'Cycles through the items in a gendbank locus line
+                ' Tokens are split on spaces. Token 0 is the name, 1 the length, 3 the molecule, 4 the
+                ' topology and 6 the date, while tokens 2 and 5 are skipped. A missing token leaves
+                ' its field unset.
+                For XL = 6 To Len(Line)
+                    If Not Mid(Line, XL, 1) = CStr(" ") Then
+                        Cap2 = ""
+                        ' PrevPos becomes the 0-based column where the locus name begins, and header
+                        ' blocks are read with this offset.
+                        If XNum = 0 Then PrevPos = CInt(XL - 1)
+                        Do While (Not Mid(Line, XL, 1) = CStr(" ") AndAlso XL <= Len(Line))
+                            Cap2 = Cap2 & Mid(Line, XL, 1)
+                            XL = XL + 1
+                        Loop
 
-                    If XNum = 0 Then
-                        'Locus Name
-                        gb.LocusName = Cap2
-                    ElseIf XNum = 1 Then
-                        'Sequence Length
-                        TempLong = Val(Cap2)
-                    ElseIf XNum = 3 Then
-                        'Nucleotide Type
-                        If Cap2 = CStr("DNA") Then
-                            gb.SeqType = En.Molecule.Type.DNA
-                        ElseIf Cap2 = CStr("RNA") Then
-                            gb.SeqType = En.Molecule.Type.RNA
-                        Else
-                            gb.SeqType = En.Molecule.Type.Protein
+                        If XNum = 0 Then
+                            'Locus Name
+                            gb.LocusName = Cap2
+                        ElseIf XNum = 1 Then
+                            'Sequence Length
+                            TempLong = Val(Cap2)
+                        ElseIf XNum = 3 Then
+                            'Nucleotide Type
+                            If Cap2.EndsWith("DNA") Then
+                                gb.SeqType = En.Molecule.Type.DNA
+                            ElseIf Cap2.EndsWith("RNA") Then
+                                gb.SeqType = En.Molecule.Type.RNA
+                            Else
+                                gb.SeqType = En.Molecule.Type.Protein
+                            End If
+                        ElseIf XNum = 4 Then
+                            'Circularity
+                            If Cap2 = CStr("circular") Then
+                                gb.Conformation = En.Molecule.Conformation.Circular
+                            Else
+                                gb.Conformation = En.Molecule.Conformation.Linear
+                            End If
+                        ElseIf XNum = 6 Then
+                            'Date
+                            gb.GBDate = Cap2
                         End If
-                    ElseIf XNum = 4 Then
-                        'Circularity
-                        If Cap2 = CStr("circular") Then
-                            gb.Conformation = En.Molecule.Conformation.Circular
-                        Else
-                            gb.Conformation = En.Molecule.Conformation.Linear
-                        End If
-                    ElseIf XNum = 6 Then
-                        'Date
-                        gb.GBDate = Cap2
+                        XNum = XNum + 1
                     End If
-                    XNum = XNum + 1
-                End If
 
-            Next
-            Line = sgb.ReadLine()
+                Next
+                Line = sgb.ReadLine()
 
-            Do While Not Line Is Nothing AndAlso Not Left(Line, 6) = CStr("ORIGIN")
-                GenBank_Block = Read_GenBankBlock(sgb, PrevPos, Line)
-                If GenBank_Block(0) = CStr("DEFINITION") Then
-                    gb.Definition = GenBank_Block(1)
-                ElseIf GenBank_Block(0) = CStr("ACCESSION") Then
-                    gb.Accession = GenBank_Block(1)
-                ElseIf GenBank_Block(0) = CStr("VERSION") Then
-                    gb.Version = GenBank_Block(1)
-                ElseIf GenBank_Block(0) = CStr("KEYWORDS") Then
-                    gb.Keywords = GenBank_Block(1)
-                ElseIf GenBank_Block(0) = CStr("SOURCE") Then
-                    gb.Source = GenBank_Block(1)
-                ElseIf GenBank_Block(0) = CStr("ORGANISM") Then
-                    gb.Organism = GenBank_Block(1)
-                ElseIf GenBank_Block(0) = CStr("REFERENCE") Then
-                    Xgbsub = gb.AddReference()
-                    Xgbsub.Name = GenBank_Block(1)
-                    Line = GenBank_Block(2)
-                    ' Reference sub-keys are indented, so the reference ends at the first line
-                    ' that does not start with a space.
-                    Do While Left(Line, 1) = CStr(" ")
-                        GenBank_Block = Read_GenBankBlock(sgb, PrevPos, Line)
-                        If GenBank_Block(0) = CStr("TITLE") Then
-                            Xgbsub.Title = GenBank_Block(1)
-                        ElseIf GenBank_Block(0) = CStr("AUTHORS") Then
-                            Xgbsub.Authors = GenBank_Block(1)
-                        ElseIf GenBank_Block(0) = CStr("JOURNAL") Then
-                            Xgbsub.Journal = GenBank_Block(1)
-                        ElseIf GenBank_Block(0) = CStr("MEDLINE") Then
-                            Xgbsub.Medline = GenBank_Block(1)
-                        ElseIf GenBank_Block(0) = CStr("PUBMED") Then
-                            Xgbsub.PubMed = GenBank_Block(1)
-                        End If
+                Do While Not Line Is Nothing AndAlso Not Left(Line, 6) = CStr("ORIGIN")
+                    GenBank_Block = Read_GenBankBlock(sgb, PrevPos, Line)
+                    If GenBank_Block(0) = CStr("DEFINITION") Then
+                        gb.Definition = GenBank_Block(1)
+                    ElseIf GenBank_Block(0) = CStr("ACCESSION") Then
+                        gb.Accession = GenBank_Block(1)
+                    ElseIf GenBank_Block(0) = CStr("VERSION") Then
+                        gb.Version = GenBank_Block(1)
+                    ElseIf GenBank_Block(0) = CStr("KEYWORDS") Then
+                        gb.Keywords = GenBank_Block(1)
+                    ElseIf GenBank_Block(0) = CStr("SOURCE") Then
+                        gb.Source = GenBank_Block(1)
+                    ElseIf GenBank_Block(0) = CStr("ORGANISM") Then
+                        gb.Organism = GenBank_Block(1)
+                    ElseIf GenBank_Block(0) = CStr("REFERENCE") Then
+                        Xgbsub = gb.AddReference()
+                        Xgbsub.Name = GenBank_Block(1)
                         Line = GenBank_Block(2)
-                    Loop
-                ElseIf GenBank_Block(0) = CStr("COMMENT") Then
-                    gb.AddComment(GenBank_Block(1))
+                        ' Reference sub-keys are indented, so the reference ends at the first line
+                        ' that does not start with a space.
+                        Do While Left(Line, 1) = CStr(" ")
+                            GenBank_Block = Read_GenBankBlock(sgb, PrevPos, Line)
+                            If GenBank_Block(0) = CStr("TITLE") Then
+                                Xgbsub.Title = GenBank_Block(1)
+                            ElseIf GenBank_Block(0) = CStr("AUTHORS") Then
+                                Xgbsub.Authors = GenBank_Block(1)
+                            ElseIf GenBank_Block(0) = CStr("JOURNAL") Then
+                                Xgbsub.Journal = GenBank_Block(1)
+                            ElseIf GenBank_Block(0) = CStr("MEDLINE") Then
+                                Xgbsub.Medline = GenBank_Block(1)
+                            ElseIf GenBank_Block(0) = CStr("PUBMED") Then
+                                Xgbsub.PubMed = GenBank_Block(1)
+                            End If
+                            Line = GenBank_Block(2)
+                        Loop
+                    ElseIf GenBank_Block(0) = CStr("COMMENT") Then
+                        gb.AddComment(GenBank_Block(1))
+                        Line = GenBank_Block(2)
+                    End If
+                    ' After a REFERENCE, GenBank_Block holds its last sub-block, so this is the line
+                    ' following the whole reference.
                     Line = GenBank_Block(2)
-                End If
-                ' After a REFERENCE, GenBank_Block holds its last sub-block, so this is the line
-                ' following the whole reference.
-                Line = GenBank_Block(2)
 
-                ' Stopping before FEATURES leaves that line in Line for the feature loop below.
-                If Left(GenBank_Block(2), 8) = CStr("FEATURES") Then
-                    Exit Do
-                ElseIf GenBank_Block(0) = CStr("ORIGIN") Then
-                    Exit Do
-                End If
-            Loop
+                    ' Stopping before FEATURES leaves that line in Line for the feature loop below.
+                    If Left(GenBank_Block(2), 8) = CStr("FEATURES") Then
+                        Exit Do
+                    ElseIf GenBank_Block(0) = CStr("ORIGIN") Then
+                        Exit Do
+                    End If
+                Loop
 
-            Do While Not Line Is Nothing
-                If UCase(Left(Line, 8)) = CStr("FEATURES") Then
-                    ' Location text is read from the column of the "Location/Qualifiers" header.
-                    ' The written header gives 21. Without that header InStr returns 0, so PrevPos
-                    ' is -1.
-                    PrevPos = InStr(UCase(Line), UCase("Location/Qualifiers")) - 1
+                Do While Not Line Is Nothing
+                    If UCase(Left(Line, 8)) = CStr("FEATURES") Then
+                        ' Location text is read from the column of the "Location/Qualifiers" header.
+                        ' The written header gives 21. Without that header InStr returns 0, so PrevPos
+                        ' is -1.
+                        PrevPos = InStr(UCase(Line), UCase("Location/Qualifiers")) - 1
+                        Line = sgb.ReadLine
+                        While Not Line Is Nothing
+                            If Left(Line, 6) = CStr("ORIGIN") Then
+                                Exit Do
+                            End If
+                            ' Index 0 holds the parsed feature or Nothing, and index 1 the next unread
+                            ' line.
+                            GenBank_Block = Read_GenBankFeature(sgb, PrevPos, Line)
+                            Dim Feat_Type As Object
+                            If Not IsNothing(GenBank_Block(0)) Then
+                                Feat_Type = GenBank_Block(0).type
+                                gb.AddFeature(GenBank_Block(0))
+                            End If
+
+                            Line = GenBank_Block(1)
+                        End While
+                    ElseIf Left(Line, 6) = CStr("ORIGIN") Then
+                        Exit Do
+                    End If
                     Line = sgb.ReadLine
-                    While Not Line Is Nothing
-                        If Left(Line, 6) = CStr("ORIGIN") Then
-                            Exit Do
-                        End If
-                        ' Index 0 holds the parsed feature or Nothing, and index 1 the next unread
-                        ' line.
-                        GenBank_Block = Read_GenBankFeature(sgb, PrevPos, Line)
-                        Dim Feat_Type As Object
-                        If Not IsNothing(GenBank_Block(0)) Then
-                            Feat_Type = GenBank_Block(0).type
-                            gb.AddFeature(GenBank_Block(0))
-                        End If
-
-                        Line = GenBank_Block(1)
-                    End While
-                ElseIf Left(Line, 6) = CStr("ORIGIN") Then
-                    Exit Do
-                End If
-                Line = sgb.ReadLine
-            Loop
-            Do While Not Line Is Nothing AndAlso Not UCase(Left(Line, 6)) = CStr("ORIGIN")
-                GenBank_Block = Read_GenBankBlock(sgb, PrevPos, Line)
-                Line = GenBank_Block(2)
-            Loop
-            ' Moves Line to the first sequence line after ORIGIN.
-            Do While Not Line Is Nothing
-                If Left(Line, 6) = CStr("ORIGIN") Then
+                Loop
+                Do While Not Line Is Nothing AndAlso Not UCase(Left(Line, 6)) = CStr("ORIGIN")
+                    GenBank_Block = Read_GenBankBlock(sgb, PrevPos, Line)
+                    Line = GenBank_Block(2)
+                Loop
+                ' Moves Line to the first sequence line after ORIGIN.
+                Do While Not Line Is Nothing
+                    If Left(Line, 6) = CStr("ORIGIN") Then
+                        Line = sgb.ReadLine
+                        Exit Do
+                    End If
                     Line = sgb.ReadLine
-                    Exit Do
-                End If
-                Line = sgb.ReadLine
-            Loop
+                Loop
 
-            Dim CharCnt As Integer
-            Dim TempNuc As Object
-            CharCnt = 0
-            Do While Not Line Is Nothing
-                ' The record ends only at a line that is exactly "//".
-                If CStr(Line) = CStr("//") Then Exit Do
-                ' Index 0 is the cleaned sequence and index 1 the count of invalid characters.
-                TempNuc = CheckSeq(Line, True)
-                TempStr &= TempNuc(0)
-                CharCount += Len(TempStr)
-                CharCnt += TempNuc(1)
-                Line = sgb.ReadLine
-            Loop
-            gb.Sequence = TempStr
-        Else
-            'Not a GenBank File
-            If Left(Line, 1) = CStr(">") Then
-                gb.Type = En.File.Type.FASTA
-                ' The whole header line, ">" included, is kept as the locus name.
-                gb.LocusName = Line
-                ' The record ends at the next header line.
-                Line = Split(sgb.ReadToEnd, vbLf & ">")(0)
+                Dim CharCnt As Integer
+                Dim TempNuc As Object
+                CharCnt = 0
+                Do While Not Line Is Nothing
+                    ' The record ends only at a line that is exactly "//".
+                    If CStr(Line) = CStr("//") Then Exit Do
+                    ' Index 0 is the cleaned sequence and index 1 the count of invalid characters.
+                    TempNuc = CheckSeq(Line, True)
+                    TempStr &= TempNuc(0)
+                    CharCount += Len(TempStr)
+                    CharCnt += TempNuc(1)
+                    Line = sgb.ReadLine
+                Loop
+                gb.Sequence = TempStr
             Else
-                gb.Type = En.File.Type.Nucleotide
-                ' A plain file has no header, so its first line is part of the sequence.
-                Line += sgb.ReadToEnd
+                'Not a GenBank File
+                If Left(Line, 1) = CStr(">") Then
+                    gb.Type = En.File.Type.FASTA
+                    ' The whole header line, ">" included, is kept as the locus name.
+                    gb.LocusName = Line
+                    ' The record ends at the next header line.
+                    Line = Split(sgb.ReadToEnd, vbLf & ">")(0)
+                Else
+                    gb.Type = En.File.Type.Nucleotide
+                    ' A plain file has no header, so its first line is part of the sequence.
+                    Line += sgb.ReadToEnd
+                End If
+                Dim RDNuc As Object
+                RDNuc = CheckSeq(Line, True)
+                gb.Sequence = RDNuc(0)
+                If RDNuc(1) > 0 Then
+                    ' Invalid characters only raise a warning; the cleaned sequence is still kept.
+                    If Not SupressMessages Then MsgBox("Invalid Characters in Nucleotide File!")
+                End If
             End If
-            Dim RDNuc As Object
-            RDNuc = CheckSeq(Line, True)
-            gb.Sequence = RDNuc(0)
-            If RDNuc(1) > 0 Then
-                ' Invalid characters only raise a warning; the cleaned sequence is still kept.
-                If Not SupressMessages Then MsgBox("Invalid Characters in Nucleotide File!")
-            End If
-        End If
-        sgb.Close()
+        Finally
+            sgb.Close()
+        End Try
         Return gb
 
     End Function
@@ -282,67 +285,68 @@ Public Class GenBankFile
         ' With no path given and no FilePath set, nothing is written.
         If GBFPath = "" Then Exit Sub
 
-        Dim TempFile As String = System.IO.Path.GetTempFileName()
-
         ' An existing file at the path is overwritten.
         Dim sw As New System.IO.StreamWriter(GBFPath)
-        Dim TempStr As String
-        Dim NucTot As Integer
+        Try
+            Dim TempStr As String
+            Dim NucTot As Integer
 
-        TempStr = "LOCUS       " + Me.LocusName
-        ' Fields go at fixed columns 34, 47, 55 and 64. PadRight never truncates, so a locus name
-        ' longer than 22 characters shifts every later field.
-        TempStr = TempStr.PadRight(34) 'Adds Spaces
-        TempStr += CStr(Len(Me.Sequence)) & "bp"
-        TempStr = TempStr.PadRight(47) 'Adds Spaces
-        ' The type is matched by numeric value: 1 writes RNA, 2 writes Protein, anything else DNA.
-        If Me.SeqType = "1" Then TempStr += "RNA" Else If Me.SeqType = "2" Then TempStr += "Protein" Else TempStr += "DNA"
-        TempStr = TempStr.PadRight(55) 'Adds Spaces
+            TempStr = "LOCUS       " + Me.LocusName
+            ' Fields go at fixed columns 34, 47, 55 and 64. PadRight never truncates, so a locus name
+            ' longer than 22 characters shifts every later field.
+            TempStr = TempStr.PadRight(34) 'Adds Spaces
+            TempStr += CStr(Len(Me.Sequence)) & " bp"
+            TempStr = TempStr.PadRight(47) 'Adds Spaces
+            ' The type is matched by numeric value: 1 writes RNA, 2 writes Protein, anything else DNA.
+            If Me.SeqType = "1" Then TempStr += "RNA" Else If Me.SeqType = "2" Then TempStr += "Protein" Else TempStr += "DNA"
+            TempStr = TempStr.PadRight(55) 'Adds Spaces
 
-        ' A value of 0 is written as linear and any other value as circular.
-        If Me.Conformation = 0 Then
-            TempStr += "linear"
-        Else
-            TempStr += "circular"
-        End If
-        TempStr = TempStr.PadRight(64) 'Adds Spaces
-        TempStr += Me.GBDate
-        sw.WriteLine(TempStr)
-        sw.WriteLine("DEFINITION  " + Me.Definition)
-        sw.WriteLine("ACCESSION   " + Me.Accession)
-        ' Only the LOCUS, DEFINITION, ACCESSION and FEATURES header lines are written.
-        ' Location/Qualifiers starts at column 22, which ReadFile uses for feature locations.
-        sw.WriteLine("FEATURES             Location/Qualifiers")
-
-        If Not IsNothing(Features) Then
-            For Each Feat In Features
-                sw.Write(GetFeatureText(Feat))
-            Next
-        End If
-        sw.WriteLine("ORIGIN      ")
-        NucTot = 1
-        ' Each line holds a position padded to 20, then up to six 10-base blocks, so 60 bases per
-        ' line. 65 bases give lines at 1 and 61. An empty sequence still writes a single line "1".
-        Do
-            TempStr = CStr(NucTot)
-            TempStr = TempStr.PadLeft(20)
-
-            For XL1 = 1 To 6
-                TempStr += " "
-                If NucTot + 9 <= Len(Me.Sequence) Then
-                    TempStr += Mid(Me.Sequence, NucTot, 10)
-                Else
-                    TempStr += Mid(Me.Sequence, NucTot, Len(Me.Sequence) - NucTot + 1)
-                    NucTot = Len(Me.Sequence) + 1
-                    Exit For
-                End If
-                NucTot += 10
-            Next
+            ' A value of 0 is written as linear and any other value as circular.
+            If Me.Conformation = 0 Then
+                TempStr += "linear"
+            Else
+                TempStr += "circular"
+            End If
+            TempStr = TempStr.PadRight(64) 'Adds Spaces
+            TempStr += Me.GBDate
             sw.WriteLine(TempStr)
-            If NucTot > Len(Me.Sequence) Then Exit Do
-        Loop
-        sw.WriteLine("//")
-        sw.Close()
+            sw.WriteLine("DEFINITION  " + Me.Definition)
+            sw.WriteLine("ACCESSION   " + Me.Accession)
+            ' Only the LOCUS, DEFINITION, ACCESSION and FEATURES header lines are written.
+            ' Location/Qualifiers starts at column 22, which ReadFile uses for feature locations.
+            sw.WriteLine("FEATURES             Location/Qualifiers")
+
+            If Not IsNothing(Features) Then
+                For Each Feat In Features
+                    sw.Write(GetFeatureText(Feat))
+                Next
+            End If
+            sw.WriteLine("ORIGIN      ")
+            NucTot = 1
+            ' Each line holds a position padded to 20, then up to six 10-base blocks, so 60 bases per
+            ' line. 65 bases give lines at 1 and 61. An empty sequence still writes a single line "1".
+            Do
+                TempStr = CStr(NucTot)
+                TempStr = TempStr.PadLeft(20)
+
+                For XL1 = 1 To 6
+                    TempStr += " "
+                    If NucTot + 9 <= Len(Me.Sequence) Then
+                        TempStr += Mid(Me.Sequence, NucTot, 10)
+                    Else
+                        TempStr += Mid(Me.Sequence, NucTot, Len(Me.Sequence) - NucTot + 1)
+                        NucTot = Len(Me.Sequence) + 1
+                        Exit For
+                    End If
+                    NucTot += 10
+                Next
+                sw.WriteLine(TempStr)
+                If NucTot > Len(Me.Sequence) Then Exit Do
+            Loop
+            sw.WriteLine("//")
+        Finally
+            sw.Close()
+        End Try
     End Sub
 
     Public Class GenBankReference 'Entry Exists for each Reference, InGenBank File  
