@@ -34,6 +34,7 @@ Public Class Hairpin
             Return TrimSize_Val
         End Get
         Set(ByVal Value As Integer)
+            TrimSize_Val = Value
             ' Zero, or a value at least the original length, restores the original sequence and
             ' fold. Bulges are cleared for every value so the next read recomputes them.
             If Value = 0 Or Value >= Len(Orig_FoldString) Then
@@ -192,6 +193,9 @@ Public Class Hairpin
                                     Dim MyStart As Integer
                                     MyStart = ThisMir.StartPos - ParentHP.Trimmed5
                                     MyEnd = ThisMir.EndPos - ParentHP.Trimmed5
+                                    StartPos = MyStart
+                                    EndPos = MyEnd
+                                    Exit For
                                 Else
                                     StartPos = ThisMir.StartPos
                                     EndPos = ThisMir.EndPos
@@ -561,6 +565,9 @@ Recorded:
                             Dim MyStart As Integer
                             MyStart = ThisMir.StartPos - ParentHP.Trimmed5
                             MyEnd = ThisMir.EndPos - ParentHP.Trimmed5
+                            MyResult.StartPos = MyStart
+                            MyResult.EndPos = MyEnd
+                            Exit For
                         Else
                             MyResult.StartPos = ThisMir.StartPos
                             MyResult.EndPos = ThisMir.EndPos
@@ -588,6 +595,9 @@ Recorded:
                             Dim MyStart As Integer
                             MyStart = ThisMir.StartPos - ParentHP.Trimmed5
                             MyEnd = ThisMir.EndPos - ParentHP.Trimmed5
+                            MyResult.StartPos = MyStart
+                            MyResult.EndPos = MyEnd
+                            Exit For
                         Else
                             MyResult.StartPos = ThisMir.StartPos
                             MyResult.EndPos = ThisMir.EndPos
