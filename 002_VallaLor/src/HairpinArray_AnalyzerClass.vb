@@ -763,18 +763,17 @@ Public Class HairpinArray_AnalyzerClass
         Public Oligos As New OligoSet()
 
         ''' <summary>
-        ''' Pads the number after the two-letter prefix to as many digits as the hairpin count has,
-        ''' so string sorting matches numeric order. With 150 hairpins, "MR7" becomes "MR007" and
-        ''' "MR12" becomes "MR012". Val keeps only the leading number. Names must be at least two
+        ''' Pads the number after the two-letter prefix to as many digits as the largest Integer has,
+        ''' so string sorting matches numeric order. "MR7" becomes "MR0000000007" and
+        ''' "MR12" becomes "MR0000000012". Val keeps only the leading number. Names must be at least two
         ''' characters or Substring throws.
         ''' </summary>
         Public ReadOnly Property SortName() As String
             Get
-                Dim tNum, tCount As Integer
+                Dim tNum As Integer
                 tNum = CInt(Val(Name.Substring(2)))
-                tCount = HairpinArray.HairpinCount()
 
-                Return Name.Substring(0, 2) & tNum.ToString.PadLeft(Len(tCount.ToString), "0"c)
+                Return Name.Substring(0, 2) & tNum.ToString.PadLeft(Integer.MaxValue.ToString.Length, "0"c)
             End Get
         End Property
 
@@ -854,7 +853,12 @@ Public Class HairpinArray_AnalyzerClass
             Count += Scramble_5p.OligoCount
             Count += Scramble_3p.OligoCount
 
-            Count += Specific_5p.OligoCount
+            Count += Mismatch_5p.OligoCount
+            Count += Mismatch_3p.OligoCount
+
+            Count += Flanking.OligoCount
+
+            Return Count
         End Function
 
         Public Sub AddSpot(ByVal ASpot As OligoSpot)
@@ -1211,9 +1215,9 @@ Public Class HairpinArray_AnalyzerClass
                     Count += 1
                     ReDim Preserve tValArr(Count - 1)
                     If Channel = 1 Then
-                        tValArr(Count - 1) = Channel1
+                        tValArr(Count - 1) = Spot.Channel1
                     Else
-                        tValArr(Count - 1) = Channel2
+                        tValArr(Count - 1) = Spot.Channel2
                     End If
                 End If
             Next
