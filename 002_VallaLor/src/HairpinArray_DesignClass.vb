@@ -68,119 +68,47 @@ Public Class HairpinArray_DesignClass
     Public Sub SaveProbes(FilePath As String)
 
         Dim SW As New IO.StreamWriter(FilePath)
+        Try
 
-        Dim Lnk5 As String = ""
-        If Settings.Linkers.UseLnk5 Then
-            Lnk5 = Settings.Linkers.Lnk5
-        End If
+            Dim Lnk5 As String = ""
+            If Settings.Linkers.UseLnk5 Then
+                Lnk5 = Settings.Linkers.Lnk5
+            End If
 
-        ' UseLnk3 defaults to True but Lnk3 is empty, so no 3' linker appears until a sequence is
-        ' set.
-        Dim Lnk3 As String = ""
-        If Settings.Linkers.UseLnk3 Then
-            Lnk3 = Settings.Linkers.Lnk3
-        End If
+            ' UseLnk3 defaults to True but Lnk3 is empty, so no 3' linker appears until a sequence is
+            ' set.
+            Dim Lnk3 As String = ""
+            If Settings.Linkers.UseLnk3 Then
+                Lnk3 = Settings.Linkers.Lnk3
+            End If
 
-        ' Forward sets are written before Reverse ones.
-        Dim ProbeSets = AllProbeSets
+            ' Forward sets are written before Reverse ones.
+            Dim ProbeSets = AllProbeSets
 
-        If Not IsNothing(ProbeSets) Then
-            For p = 0 To ProbeSets.Length - 1
-                Dim AtLeastOne As Boolean = False
-                For s = 1 To 2 'Do it for the 5p and the 3p probe
+            If Not IsNothing(ProbeSets) Then
+                For p = 0 To ProbeSets.Length - 1
+                    Dim AtLeastOne As Boolean = False
+                    For s = 1 To 2 'Do it for the 5p and the 3p probe
 
-                    Dim Probe As ProbeTemplate
-                    If s = 1 Then
-                        Probe = ProbeSets(p).Probe5p
-                    ElseIf s = 2 Then
-                        Probe = ProbeSets(p).Probe3p
+                        Dim Probe As ProbeTemplate
+                        If s = 1 Then
+                            Probe = ProbeSets(p).Probe5p
+                        ElseIf s = 2 Then
+                            Probe = ProbeSets(p).Probe3p
 
-                    End If
-
-                    Dim OligoName As String = Probe.Name
-                    ' With StrictSize, a probe clipped at the end of a linear sequence comes back
-                    ' empty. That probe and all of its controls are then left out.
-                    Dim Sequence As String = Probe.GetSequence(RensaTraFile, True)
-
-                    If Sequence <> "" Then
-                        AtLeastOne = True
-                        Dim Replicates As Integer
-                        Replicates = Settings.Probes.Replicates
-                        ' A replicate count of zero or less writes nothing. The "_R" suffix
-                        ' appears only when more than one copy is written.
-                        For r = 1 To Replicates
-
-                            If Replicates > 1 Then
-                                SW.WriteLine(OligoName & "_R" & r & vbTab & Lnk5 & Sequence & Lnk3)
-                            Else
-                                SW.WriteLine(OligoName & vbTab & Lnk5 & Sequence & Lnk3)
-                            End If
-                        Next
-
-                        'Scrambled
-                        If Settings.Controls.Scrambled.Use Then
-                            Dim Count As Integer
-                            Count = Settings.Controls.Scrambled.Count
-                            Replicates = Settings.Controls.Scrambled.Replicates
-                            ' A new scrambled sequence is requested for each c, while all
-                            ' replicates of one c reuse the same string.
-                            For c = 1 To Count
-                                Sequence = Probe.GetScrambledSequence(RensaTraFile, -1)
-                                For r = 1 To Replicates
-
-                                    If Count = 1 AndAlso Replicates = 1 Then
-                                        SW.WriteLine(OligoName & "Sc" & vbTab & Lnk5 & Sequence & Lnk3)
-                                    ElseIf Count = 1 AndAlso Replicates > 1 Then
-                                        SW.WriteLine(OligoName & "Sc_R" & r & vbTab & Lnk5 & Sequence & Lnk3)
-                                    ElseIf Count > 1 AndAlso Replicates = 1 Then
-                                        SW.WriteLine(OligoName & "Sc_" & c & vbTab & Lnk5 & Sequence & Lnk3)
-                                    ElseIf Count > 1 AndAlso Replicates > 1 Then
-                                        SW.WriteLine(OligoName & "Sc_" & c & "_R" & r & vbTab & Lnk5 & Sequence & Lnk3)
-
-                                    End If
-                                Next
-                            Next
-                        End If
-                        'Mismatches
-                        If Settings.Controls.Mismatch.Use Then
-                            ' The StartFromEnd argument is True for the 5p probe and False for the
-                            ' 3p probe.
-                            If s = 1 Then
-                                Sequence = Probe.GetMismatchedSequence(RensaTraFile, Settings.Controls.Mismatch.Distances, True, True)
-                            ElseIf s = 2 Then
-                                Sequence = Probe.GetMismatchedSequence(RensaTraFile, Settings.Controls.Mismatch.Distances, True, False)
-                            End If
-
-                            Sequence = Sequence.ToUpper
-
-
-                            Replicates = Settings.Controls.Mismatch.Replicates
-                            For r = 1 To Replicates
-
-                                If Replicates > 1 Then
-                                    SW.WriteLine(OligoName & "Mm_R" & r & vbTab & Lnk5 & Sequence & Lnk3)
-                                Else
-                                    SW.WriteLine(OligoName & "Mm" & vbTab & Lnk5 & Sequence & Lnk3)
-                                End If
-                            Next
                         End If
 
+                        Dim OligoName As String = Probe.Name
+                        ' With StrictSize, a probe clipped at the end of a linear sequence comes back
+                        ' empty. That probe and all of its controls are then left out.
+                        Dim Sequence As String = Probe.GetSequence(RensaTraFile, True)
 
-                    End If
-                Next
-
-
-                'Flanking region probes
-
-                If AtLeastOne AndAlso Settings.Controls.Flanking.Use AndAlso ProbeSets(p).FlankingCount > 0 Then
-                    Dim FLcount As Integer
-                    FLcount = ProbeSets(p).FlankingCount
-                    For f = 1 To FLcount
-                        Dim Replicates As Integer
-                        Replicates = Settings.Controls.Flanking.Replicates
-                        Dim OligoName As String = ProbeSets(p).Flanking(f - 1).Name
-                        Dim Sequence As String = ProbeSets(p).Flanking(f - 1).GetSequence(RensaTraFile, True)
                         If Sequence <> "" Then
+                            AtLeastOne = True
+                            Dim Replicates As Integer
+                            Replicates = Settings.Probes.Replicates
+                            ' A replicate count of zero or less writes nothing. The "_R" suffix
+                            ' appears only when more than one copy is written.
                             For r = 1 To Replicates
 
                                 If Replicates > 1 Then
@@ -189,15 +117,90 @@ Public Class HairpinArray_DesignClass
                                     SW.WriteLine(OligoName & vbTab & Lnk5 & Sequence & Lnk3)
                                 End If
                             Next
+
+                            'Scrambled
+                            If Settings.Controls.Scrambled.Use Then
+                                Dim Count As Integer
+                                Count = Settings.Controls.Scrambled.Count
+                                Replicates = Settings.Controls.Scrambled.Replicates
+                                ' A new scrambled sequence is requested for each c, while all
+                                ' replicates of one c reuse the same string.
+                                For c = 1 To Count
+                                    Sequence = Probe.GetScrambledSequence(RensaTraFile, -1)
+                                    For r = 1 To Replicates
+
+                                        If Count = 1 AndAlso Replicates = 1 Then
+                                            SW.WriteLine(OligoName & "Sc" & vbTab & Lnk5 & Sequence & Lnk3)
+                                        ElseIf Count = 1 AndAlso Replicates > 1 Then
+                                            SW.WriteLine(OligoName & "Sc_R" & r & vbTab & Lnk5 & Sequence & Lnk3)
+                                        ElseIf Count > 1 AndAlso Replicates = 1 Then
+                                            SW.WriteLine(OligoName & "Sc_" & c & vbTab & Lnk5 & Sequence & Lnk3)
+                                        ElseIf Count > 1 AndAlso Replicates > 1 Then
+                                            SW.WriteLine(OligoName & "Sc_" & c & "_R" & r & vbTab & Lnk5 & Sequence & Lnk3)
+
+                                        End If
+                                    Next
+                                Next
+                            End If
+                            'Mismatches
+                            If Settings.Controls.Mismatch.Use Then
+                                ' The StartFromEnd argument is True for the 5p probe and False for the
+                                ' 3p probe.
+                                If s = 1 Then
+                                    Sequence = Probe.GetMismatchedSequence(RensaTraFile, Settings.Controls.Mismatch.Distances, True, True)
+                                ElseIf s = 2 Then
+                                    Sequence = Probe.GetMismatchedSequence(RensaTraFile, Settings.Controls.Mismatch.Distances, True, False)
+                                End If
+
+                                Sequence = Sequence.ToUpper
+
+
+                                Replicates = Settings.Controls.Mismatch.Replicates
+                                For r = 1 To Replicates
+
+                                    If Replicates > 1 Then
+                                        SW.WriteLine(OligoName & "Mm_R" & r & vbTab & Lnk5 & Sequence & Lnk3)
+                                    Else
+                                        SW.WriteLine(OligoName & "Mm" & vbTab & Lnk5 & Sequence & Lnk3)
+                                    End If
+                                Next
+                            End If
+
+
                         End If
                     Next
 
-                End If
-            Next
 
-        End If
+                    'Flanking region probes
 
-        SW.Close()
+                    If AtLeastOne AndAlso Settings.Controls.Flanking.Use AndAlso ProbeSets(p).FlankingCount > 0 Then
+                        Dim FLcount As Integer
+                        FLcount = ProbeSets(p).FlankingCount
+                        For f = 1 To FLcount
+                            Dim Replicates As Integer
+                            Replicates = Settings.Controls.Flanking.Replicates
+                            Dim OligoName As String = ProbeSets(p).Flanking(f - 1).Name
+                            Dim Sequence As String = ProbeSets(p).Flanking(f - 1).GetSequence(RensaTraFile, True)
+                            If Sequence <> "" Then
+                                For r = 1 To Replicates
+
+                                    If Replicates > 1 Then
+                                        SW.WriteLine(OligoName & "_R" & r & vbTab & Lnk5 & Sequence & Lnk3)
+                                    Else
+                                        SW.WriteLine(OligoName & vbTab & Lnk5 & Sequence & Lnk3)
+                                    End If
+                                Next
+                            End If
+                        Next
+
+                    End If
+                Next
+
+            End If
+
+        Finally
+            SW.Close()
+        End Try
 
     End Sub
 
@@ -466,7 +469,7 @@ Public Class HairpinArray_DesignClass
             End Get
         End Property
         Public Sub New(StartPos As Integer, EndPos As Integer)
-            Me.New("", 0, StartPos, EndPos)
+            Me.New("", 0, StartPos, EndPos - StartPos + 1)
         End Sub
         Public Sub New(Optional Name As String = "", Optional Orientation As Byte = 0, Optional StartPos As Integer = 1, Optional Size As Integer = 1)
             Me.Name = Name
