@@ -480,7 +480,7 @@ Public Class HairpinFile
                 EPos = InStrRev(Me.FoldString_Val, "(", EPos)
             ElseIf EPos >= Me.ApexClosePos Then
                 EPos = FindPartner(InStrRev(Me.FoldString_Val, ")", EPos), Me.FoldString_Val)
-                If EPos < SPos Then
+                If EPos <= SPos Then
                     SPos = EPos
                     EPos = Me.ApexOpenPos
                 End If
@@ -639,8 +639,10 @@ Public Class HairpinFile
                 If (IntEnd2 - IntStart2 + 1) > MaxLen Then GoTo AbsMinLengthReached
             ElseIf Sizemode = 1 Then
                 If (IntEnd2 - IntStart2 + 1 - TApexSize) > MaxLen Then GoTo AbsMinLengthReached
-            ElseIf Sizemode = 2 OrElse Sizemode = 3 Then
-                ' For modes 2 and 3 the starting span fails only when both arms exceed MaxLen.
+            ElseIf Sizemode = 2 Then
+                ' For mode 2 the starting span fails when either arm exceeds MaxLen; for mode 3 only when both do.
+                If (TApexOpen - IntStart2 + 1) > MaxLen OrElse (IntEnd2 - TApexClose + 1) > MaxLen Then GoTo AbsMinLengthReached
+            ElseIf Sizemode = 3 Then
                 If (TApexOpen - IntStart2 + 1) > MaxLen AndAlso (IntEnd2 - TApexClose + 1) > MaxLen Then GoTo AbsMinLengthReached
             End If
             Dim FInFSTart As Integer
@@ -886,6 +888,8 @@ AbsMinLengthReached:
                                     Exit For
                                 End If
                             Next nHP
+                            ' No hairpin holds all MIRs.
+                            If IsNothing(TmpHPOri) = True Then Return Nothing
                             'The mir region is contained by the hairpin selected from the list... however
                             'there may be another hairpin containing that hairpin selected from the list... we have to disregard that situation
                             'Therefore we will see if a larger, chronologically acceptable hairpin structure also contains the region...
@@ -1555,16 +1559,15 @@ NextBulge:
                 Return UBound(Tmp) + 1
             End Function
             ''' <summary>
-            ''' Keeps bulges whose outer pair lies outside the MIR stem (LOpen at or before its
-            ''' start, RClose at or after its end) and whose inner pair lies outside the stem's apex
-            ''' pair.
+            ''' Keeps bulges whose outer pair lies inside the MIR stem (LOpen at or after its start,
+            ''' RClose at or before its end) and whose inner pair lies outside the stem's apex pair.
             ''' </summary>
             Function MirStem_Bulges()
                 If IsNothing(Me.ParentHP.Bulges) = True Then Return Nothing
                 Dim Tmp() As Hairpin.Bulge
                 Dim TmpInd As Integer
                 For Each cb As Hairpin.Bulge In Me.ParentHP.Bulges
-                    If cb.LOpen <= Me.MirStemStart And cb.RClose >= Me.MirStemEnd Then
+                    If cb.LOpen >= Me.MirStemStart And cb.RClose <= Me.MirStemEnd Then
                         If cb.LClose <= Me.MirStemApexOpen And cb.ROpen >= Me.MirStemApexClose Then
                             TmpInd += 1
                             If IsNothing(Tmp) = True Then
@@ -1763,11 +1766,12 @@ NextBulge:
                     TmpHP.FoldString = ParentHP.FoldString
                 End If
                 TmpHP.Sequence = ParentHP.Sequence
-                ' A multi-branch string is replaced by the parent's masked fold string. Masking
-                ' keeps the length, so positions still match the sequence.
+                ' A multi-branch string is replaced by the parent's masked fold string when one is
+                ' found. Masking keeps the length, so positions still match the sequence.
                 If TmpHP.FoldStrIsAbs = False Then
                     'Returns the absolute Fold String with the outermost regions outside the outtermost hairpins masked
-                    TmpHP.FoldString = ParentHP.GetAbsFoldStr(0, 0, 0, False)
+                    Dim tmpAbsStr = ParentHP.GetAbsFoldStr(0, 0, 0, False)
+                    If IsNothing(tmpAbsStr) = False Then TmpHP.FoldString = tmpAbsStr
                 End If
                 ' A SizeLimMode of 0 turns sizing off. Values 1 to 4 select SizeFoldStr modes 0 to
                 ' 3, hence the -1. Untrimmed sizing masks with dots, so the length stays equal to
@@ -1881,9 +1885,8 @@ NextBulge:
             End Function
             'Obtains the percentage of the arm connected to the apex by dividing the size of the smallest arm by the whole size 
             Function ApexPosPerc() As Integer
-                ' Adds 1 to the left arm and to the total. Two arms of 30 give 31 / 61, which
-                ' rounds to 51, so ApexPosAssym gives 1 for equal arms.
-                Return Math.Round(100 * ((StatHP_LeftArmSize + 1) / (StatHP_LeftArmSize + StatHP_RightArmSize + 1)), 0)
+                ' Two arms of 30 give 30 / 60, so 50, and ApexPosAssym gives 0 for equal arms.
+                Return Math.Round(100 * (StatHP_LeftArmSize / (StatHP_LeftArmSize + StatHP_RightArmSize)), 0)
             End Function
             'Obtains the percentage difference between the arm sizes
             Function ArmAssym() As Integer
