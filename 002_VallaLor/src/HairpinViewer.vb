@@ -11,6 +11,7 @@ Public Class HairpinViewer
     Public PS_Coordinates As Object(,), PS_Pairs As Object(,)
     Public RNAFolder As RNAFolderClass
     Friend WithEvents HPI_MI_CopyImage As New MenuItem("Copy Picture")
+    Private HPI_ImageMenu As New ContextMenu
     Private Sub HPI_MI_CopyImage_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles HPI_MI_CopyImage.Click
         ' Passing True keeps the picture on the clipboard after the application exits.
         Clipboard.SetDataObject(ImageBox.Image, True)
@@ -123,8 +124,11 @@ Public Class HairpinViewer
             Exit Sub
         End If
         Dim ImBitmap As New System.Drawing.Bitmap(ImageBox.Width, ImageBox.Height)
-        ImBitmap = DrawStructure(PS_Coordinates, PS_Pairs, ImBitmap)
-        ImageBox.Image = ImBitmap
+        Dim Drawn As System.Drawing.Bitmap = DrawStructure(PS_Coordinates, PS_Pairs, ImBitmap)
+        If IsNothing(Drawn) Then ImBitmap.Dispose()
+        Dim OldImage As System.Drawing.Image = ImageBox.Image
+        ImageBox.Image = Drawn
+        If Not IsNothing(OldImage) AndAlso OldImage IsNot Drawn Then OldImage.Dispose()
     End Sub
     Private Sub ImageBox_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ImageBox.Click
         RaiseEvent Click(Me, e)
@@ -145,6 +149,11 @@ Public Class HairpinViewer
         Dim W As Integer = ImBitmap.Width
         If H = 0 OrElse W = 0 Then Return Nothing
         If IsNothing(CoordArr) Or IsNothing(PairArr) Then Return Nothing
+        Dim G As System.Drawing.Graphics = Nothing
+        Dim BpPen As System.Drawing.Pen = Nothing
+        Dim PairPen As System.Drawing.Pen = Nothing
+        Dim HighBrush As System.Drawing.SolidBrush = Nothing
+        Dim WhiteBrush As System.Drawing.SolidBrush = Nothing
 
         Try
 
@@ -190,11 +199,11 @@ Public Class HairpinViewer
                 CoordArr(1, I) = ((CoordArr(1, I) - Ymax) * Zoom + 5) + H0
             Next
 
-            Dim G As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(ImBitmap)
-            Dim BpPen As New System.Drawing.Pen(System.Drawing.Color.Black, 1)
-            Dim PairPen As New System.Drawing.Pen(System.Drawing.Color.Red, 1)
-            Dim HighBrush As New System.Drawing.SolidBrush(System.Drawing.Color.Red)
-            Dim WhiteBrush As New System.Drawing.SolidBrush(System.Drawing.Color.White)
+            G = System.Drawing.Graphics.FromImage(ImBitmap)
+            BpPen = New System.Drawing.Pen(System.Drawing.Color.Black, 1)
+            PairPen = New System.Drawing.Pen(System.Drawing.Color.Red, 1)
+            HighBrush = New System.Drawing.SolidBrush(System.Drawing.Color.Red)
+            WhiteBrush = New System.Drawing.SolidBrush(System.Drawing.Color.White)
             ' A new bitmap starts transparent, so it is painted white before any lines are drawn.
             G.FillRectangle(WhiteBrush, 0, 0, ImBitmap.Width, ImBitmap.Height)
             Dim X1, X2, Y1, Y2 As Integer
@@ -214,7 +223,7 @@ Public Class HairpinViewer
                 Y1 = Math.Round(CoordArr(1, (PairArr(0, I) - 1)), 0)
                 X2 = Math.Round(CoordArr(0, (PairArr(1, I) - 1)), 0)
                 Y2 = Math.Round(CoordArr(1, (PairArr(1, I) - 1)), 0)
-                G.DrawLine(BpPen, X1, Y1, X2, Y2)
+                G.DrawLine(PairPen, X1, Y1, X2, Y2)
             Next
             If Not IsNothing(HighNucs) Then
                 Dim PenBrush As New SolidBrush(Color.Red)
@@ -224,17 +233,24 @@ Public Class HairpinViewer
                     Y1 = Math.Round(CoordArr(1, HighNucs(I) - 1), 0)
                     G.FillEllipse(HighBrush, X1 - 3, Y1 - 3, 6, 6)
                 Next
+                PenBrush.Dispose()
             End If
             Return Canvas
         Catch ex As Exception
             ' Any failure returns Nothing, so the caller leaves the picture empty.
             Return Nothing
+        Finally
+            If Not IsNothing(G) Then G.Dispose()
+            If Not IsNothing(BpPen) Then BpPen.Dispose()
+            If Not IsNothing(PairPen) Then PairPen.Dispose()
+            If Not IsNothing(HighBrush) Then HighBrush.Dispose()
+            If Not IsNothing(WhiteBrush) Then WhiteBrush.Dispose()
         End Try
     End Function
 
     Private Sub ImageBox_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ImageBox.MouseUp
         If e.Button = MouseButtons.Right AndAlso Not IsNothing(ImageBox.Image) Then
-            Dim imageMenu As New ContextMenu
+            Dim imageMenu As ContextMenu = HPI_ImageMenu
             imageMenu.MenuItems.Add(HPI_MI_CopyImage)
             Dim p As Point = New Point
             p.X = e.X
