@@ -134,8 +134,11 @@ Module Mod_ArrayOps
                 End If
 
                 If CBool(SortNum) Then
-                    TmpSortArr = Arr_StngToIntArr(TmpSortArr)
+                    TmpSortArr = Array.ConvertAll(CType(Arr_StngToIntArr(TmpSortArr), Integer()), Function(x) CObj(x))
                 End If
+
+                If IsNothing(SortRangeStart) Then SortRangeStart = 0
+                If IsNothing(SortRangeLen) Then SortRangeLen = TmpSortArr.Length - SortRangeStart
 
                 ' Because InpArr is passed as the items array, the caller's array is reordered in
                 ' place to follow the keys.
@@ -155,12 +158,9 @@ Module Mod_ArrayOps
                     If IsNothing(EnumColumn) Then EnumColumn = 2
 
                     Dim EnumArr(UBound(InpArr, EnumColumn)) As Object
+                    ReDim TmpSortArr(UBound(InpArr, EnumColumn))
 
-                    If EnumColumn = 1 Then
-                        ReDim TmpArr(UBound(InpArr, EnumColumn), 1)
-                    ElseIf EnumColumn = 2 Then
-                        ReDim TmpArr(1, UBound(InpArr, EnumColumn))
-                    End If
+                    ReDim TmpArr(UBound(InpArr, 1), UBound(InpArr, 2))
 
                     For i As Integer = 0 To UBound(InpArr, EnumColumn)
                         ' EnumArr starts as 0 to n so that, once sorted with the keys, it lists
@@ -175,8 +175,11 @@ Module Mod_ArrayOps
                     Next
 
                     If CBool(SortNum) Then
-                        TmpSortArr = Arr_StngToIntArr(TmpSortArr)
+                        TmpSortArr = Array.ConvertAll(CType(Arr_StngToIntArr(TmpSortArr), Integer()), Function(x) CObj(x))
                     End If
+
+                    If IsNothing(SortRangeStart) Then SortRangeStart = 0
+                    If IsNothing(SortRangeLen) Then SortRangeLen = TmpSortArr.Length - SortRangeStart
 
                     Array.Sort(TmpSortArr, EnumArr, SortRangeStart, SortRangeLen)
 
@@ -187,13 +190,13 @@ Module Mod_ArrayOps
                     If EnumColumn = 1 Then
                         For i As Integer = 0 To UBound(InpArr, 1)
                             For i2 As Integer = 0 To UBound(InpArr, 2)
-                                TmpArr(i, i2) = TmpArr(CInt(EnumArr(i)), i2)
+                                TmpArr(i, i2) = InpArr(CInt(EnumArr(i)), i2)
                             Next
                         Next
                     ElseIf EnumColumn = 2 Then
                         For i As Integer = 0 To UBound(InpArr, 2)
                             For i2 As Integer = 0 To UBound(InpArr, 1)
-                                TmpArr(i, i2) = TmpArr(i, CInt(EnumArr(i2)))
+                                TmpArr(i2, i) = InpArr(i2, CInt(EnumArr(i)))
                             Next
                         Next
                     End If
@@ -288,7 +291,7 @@ Module Mod_ArrayOps
             End If
 
             If CBool(SortNum) Then
-                TmpSortArr = Arr_StngToIntArr(TmpSortArr)
+                TmpSortArr = Array.ConvertAll(CType(Arr_StngToIntArr(TmpSortArr), Integer()), Function(x) CObj(x))
             End If
 
             Dim TmpArr(3, UBound(TmpSortArr)) As Object
