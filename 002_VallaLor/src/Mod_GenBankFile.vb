@@ -30,7 +30,7 @@ Module Mod_GenBankFile
             ' Columns 1 to LeftMarg hold the keyword. A blank keyword column marks a continuation
             ' line.
             AnnotType = UCase(Trim(Left(Line, LeftMarg)))
-            TxtPart = Mid(Line, LeftMarg + 1, Len(Line) - LeftMarg)
+            TxtPart = Mid(Line, LeftMarg + 1)
 
             If AnnotType <> "" Then
                 ' A second keyword line starts the next block, so it is returned unconsumed.
@@ -91,7 +91,7 @@ Module Mod_GenBankFile
             If Left(Line, 6) = "ORIGIN" Then Exit Do
 
             AnnotType = UCase(Trim(Left(Line, LeftMarg)))
-            TxtPart = Mid(Line, LeftMarg + 1, Len(Line) - LeftMarg)
+            TxtPart = Mid(Line, LeftMarg + 1)
 
             If AnnotType <> "" Then
                 Feature.Type = AnnotType
@@ -103,6 +103,14 @@ Module Mod_GenBankFile
                     Feature.Orientation = En.Molecule.Orientation.Direct
                 End If
 
+                ' Location continuation lines are joined; Line is left at the next unread line.
+                Line = SR.ReadLine()
+                Do While Not IsNothing(Line)
+                    If Left(Line, 6) = "ORIGIN" OrElse Trim(Left(Line, LeftMarg)) <> "" OrElse Left(Mid(Line, LeftMarg + 1), 1) = "/" Then Exit Do
+                    TxtPart &= Trim(Mid(Line, LeftMarg + 1))
+                    OrigTxt &= vbCrLf & Line
+                    Line = SR.ReadLine()
+                Loop
                 Feature.LocStr = TxtPart
 
                 ' After stripping, "complement(join(<10..20,30..40))" becomes "10..20,30..40",
@@ -140,14 +148,14 @@ Module Mod_GenBankFile
 
         If Feature.Type <> "" Then
 
-            Line = SR.ReadLine()
+            ' Line already holds the first line after the location.
             OrigTxt &= vbCrLf & Line
 
             Do While Not IsNothing(Line)
                 If Left(Line, 6) = "ORIGIN" Then Exit Do
 
                 AnnotType = UCase(Trim(Left(Line, LeftMarg)))
-                TxtPart = Mid(Line, LeftMarg + 1, Len(Line) - LeftMarg)
+                TxtPart = Mid(Line, LeftMarg + 1)
 
                 ' A keyword line belongs to the next feature and ends this one.
                 If AnnotType <> "" Then
@@ -172,7 +180,7 @@ Module Mod_GenBankFile
                     Prop.Type = Split(TxtPart, "=")(0).Replace("/", "")
 
                     If InStr(TxtPart, "=") > 0 Then
-                        TxtPart = Split(TxtPart, "=")(1)
+                        TxtPart = Mid(TxtPart, InStr(TxtPart, "=") + 1)
 
                         ' Quoted values lose every quote, and unquoted values lose backslashes
                         ' instead.
@@ -193,7 +201,7 @@ Module Mod_GenBankFile
                     ' keyword line, ORIGIN or end of file.
                     Do Until IsNothing(Line) OrElse Left(Line, 6) = "ORIGIN"
                         AnnotType = UCase(Trim(Left(Line, LeftMarg)))
-                        TxtPart = Mid(Line, LeftMarg + 1, Len(Line) - LeftMarg)
+                        TxtPart = Mid(Line, LeftMarg + 1)
                         If AnnotType <> "" OrElse Left(TxtPart, 1) = "/" Then
                             Exit Do
                         End If
@@ -323,62 +331,71 @@ Module Mod_GenBankFile
 
         tmpFile = IO.Path.GetTempFileName
         Dim OutFile As New IO.StreamWriter(tmpFile)
+        Dim SR As IO.StreamReader = Nothing
+        Try
 
-        Dim GB As New GenBankFile 'GB is for Saving only!
-        GB = SF.Clone
+            Dim GB As New GenBankFile 'GB is for Saving only!
+            GB = SF.Clone
 
-        Dim SR As New IO.StreamReader(GB.FilePath)
+            SR = New IO.StreamReader(GB.FilePath)
 
-        Line = SR.ReadLine
-        ' The three spaces after the accession become "_Ex", which is the same length, so the line
-        ' keeps its columns. Without those spaces the line is copied unchanged.
-        OutFile.WriteLine(Replace(Line, GB.Accession & "   ", GB.Accession & "_Ex"))
-
-        ' The source must contain a FEATURES line. Everything before it is copied verbatim, and
-        ' its old feature table is replaced.
-        Do
             Line = SR.ReadLine
-            If UCase(Mid(Line, 1, 8)) = "FEATURES" Then Exit Do
+            ' The three spaces after the accession become "_Ex", which is the same length, so the line
+            ' keeps its columns. Without those spaces the line is copied unchanged.
+            OutFile.WriteLine(Replace(Line, GB.Accession & "   ", GB.Accession & "_Ex"))
+
+            ' The source must contain a FEATURES line. Everything before it is copied verbatim, and
+            ' its old feature table is replaced.
+            Do
+                Line = SR.ReadLine
+                If IsNothing(Line) Then Throw New IO.InvalidDataException("No FEATURES line in " & GB.FilePath)
+                If UCase(Mid(Line, 1, 8)) = "FEATURES" Then Exit Do
+                OutFile.WriteLine(Line)
+            Loop
+
+            If TxtTmp <> "" Then
+                OutFile.WriteLine(TxtTmp)
+            End If
+
             OutFile.WriteLine(Line)
-        Loop
 
-        If TxtTmp <> "" Then
-            OutFile.WriteLine(TxtTmp)
-        End If
-
-        OutFile.WriteLine(Line)
-
-        ' Export features
-        For Each F As GenBankFile.GenBankFeature In GB.Features
-            OutFile.Write(GetFeatureText(F))
-        Next
-
-        OutFile.WriteLine("ORIGIN      ")
-
-        ' Each line is the first base's position right-aligned in 20 characters, then up to six
-        ' space-separated groups of ten bases. Lines therefore start at 1, 61, 121 and so on.
-        StartPos = 1
-        Do
-            Segm = StartPos
-            Segm = Segm.PadLeft(20)
-            For iK = 1 To 6
-                Segm &= " "
-                If StartPos + 9 <= Len(GB.Sequence) Then
-                    Segm &= Mid(GB.Sequence, StartPos, 10)
-                Else
-                    Segm &= Mid(GB.Sequence, StartPos, Len(GB.Sequence) - StartPos + 1)
-                    Exit For
-                End If
-                StartPos = StartPos + 10
+            ' Export features
+            For Each F As GenBankFile.GenBankFeature In GB.Features
+                OutFile.Write(GetFeatureText(F))
             Next
-            OutFile.WriteLine(Segm)
-        Loop While StartPos + 9 <= Len(GB.Sequence)
-        OutFile.WriteLine("//")
-        SR.Close()
-        OutFile.Close()
 
-        IO.File.Copy(tmpFile, FilePath, True)
-        IO.File.Delete(tmpFile)
+            OutFile.WriteLine("ORIGIN      ")
+
+            ' Each line is the first base's position right-aligned in 20 characters, then up to six
+            ' space-separated groups of ten bases. Lines therefore start at 1, 61, 121 and so on.
+            StartPos = 1
+            Do
+                Segm = StartPos
+                Segm = Segm.PadLeft(20)
+                For iK = 1 To 6
+                    Segm &= " "
+                    If StartPos + 9 <= Len(GB.Sequence) Then
+                        Segm &= Mid(GB.Sequence, StartPos, 10)
+                    Else
+                        Segm &= Mid(GB.Sequence, StartPos, Len(GB.Sequence) - StartPos + 1)
+                        StartPos = Len(GB.Sequence) + 1
+                        Exit For
+                    End If
+                    StartPos = StartPos + 10
+                Next
+                OutFile.WriteLine(Segm)
+            Loop While StartPos <= Len(GB.Sequence)
+            OutFile.WriteLine("//")
+            SR.Close()
+            OutFile.Close()
+
+            IO.File.Copy(tmpFile, FilePath, True)
+            IO.File.Delete(tmpFile)
+        Finally
+            If Not IsNothing(SR) Then SR.Close()
+            OutFile.Close()
+            If IO.File.Exists(tmpFile) Then IO.File.Delete(tmpFile)
+        End Try
     End Sub
 
 End Module
