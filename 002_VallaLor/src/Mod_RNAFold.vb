@@ -66,9 +66,10 @@ Module Mod_RNAFold
             proc2.StartInfo.WindowStyle = ProcessWindowStyle.Hidden
             proc2.Start()
             proc2.WaitForExit()
+            proc2.Dispose()
 
             If File.Exists(FoldFilePath) = False Then
-                Return Nothing
+                Exit Try
             End If
             sr = New StreamReader(FoldFilePath)
             If IsArray(Seq) Then
@@ -171,10 +172,11 @@ Module Mod_RNAFold
             proc2.StartInfo.WindowStyle = ProcessWindowStyle.Hidden
             proc2.Start()
             proc2.WaitForExit()
+            proc2.Dispose()
 
             Dim line, f
             If File.Exists(FoldFilePath) = False Then
-                Return Nothing
+                Exit Try
             End If
             sr = New StreamReader(FoldFilePath)
             If IsArray(Seq) Then
@@ -288,9 +290,10 @@ Module Mod_RNAFold
             proc2.StartInfo.WindowStyle = ProcessWindowStyle.Hidden
             proc2.Start()
             proc2.WaitForExit()
+            proc2.Dispose()
 
             If File.Exists(FoldFilePath) = False Then
-                Return Nothing
+                Exit Try
             End If
             sr = New StreamReader(FoldFilePath)
             Dim line
@@ -305,7 +308,7 @@ Module Mod_RNAFold
                     End While
                     line = sr.ReadLine
                     Energy = sr.ReadLine
-                    Energy = Val(Split(Split(Energy, "(")(1), ")")(0))
+                    Energy = Val(Split(Split(Energy, " (")(1), ")")(0))
                     RFstr2(i) = Energy
                 Next
                 sr.Close()
