@@ -20,7 +20,7 @@ Module Mod_Var
 		For Each x As String In Directory.GetFiles(TempFolder)
 			Ext = Path.GetExtension(x)
 			Select Case Ext
-				Case "ss", "txt", "bat"
+				Case ".ss", ".txt", ".bat"
 					File.Delete(x)
 			End Select
 		Next
