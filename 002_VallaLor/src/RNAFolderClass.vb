@@ -133,24 +133,32 @@ Public Class RNAFolderClass
         Dim CurrLine As String = "." : Dim CurrFileName As String
         If System.IO.File.Exists(System.IO.Path.Combine(Dir_Temp, "RF_Out.txt")) Then
             Dim sr As New System.IO.StreamReader(System.IO.Path.Combine(Dir_Temp, "RF_Out.txt"))
-            ' CurrLine starts as "." so the loop runs at least once. ReadLine returns Nothing at
-            ' end of file, which ends it.
-            While Not IsNothing(CurrLine)
-                CurrLine = sr.ReadLine()
-                If Mid(CurrLine, 1, 4) = ">RF_" Then
-                    CurrIndex = Val(Split(CurrLine, ">RF_")(1))
-                    ' This skips the sequence line that follows each header.
-                    CurrPSString = sr.ReadLine()
+            Try
+                ' CurrLine starts as "." so the loop runs at least once. ReadLine returns Nothing at
+                ' end of file, which ends it.
+                While Not IsNothing(CurrLine)
                     CurrLine = sr.ReadLine()
-                    ' The result line looks like "((...)) (-1.20)". It gives the fold "((...))"
-                    ' and Val("-1.20"), which the Integer Energy stores as -1.
-                    FoldString = Split(CurrLine, " (")(0)
-                    Eng = Val(Split(CurrLine, " (")(1).Replace(")", ""))
-                    Entries(CurrIndex).FoldString = FoldString
-                    Entries(CurrIndex).Energy = Eng
-                End If
-            End While
-            sr.Close()
+                    If Mid(CurrLine, 1, 4) = ">RF_" Then
+                        CurrIndex = Val(Split(CurrLine, ">RF_")(1))
+                        ' This skips the sequence line that follows each header.
+                        CurrPSString = sr.ReadLine()
+                        CurrLine = sr.ReadLine()
+                        ' The result line looks like "((...)) (-1.20)". It gives the fold "((...))"
+                        ' and Val("-1.20"), which the Integer Energy stores as -1.
+                        FoldString = Split(CurrLine, " (")(0)
+                        If InStr(CurrLine, " (") > 0 Then
+                            Eng = Val(Split(CurrLine, " (")(1).Replace(")", ""))
+                        Else
+                            FoldString = Split(CurrLine, " ")(0)
+                            Eng = Val(Trim(Mid(CurrLine, Len(FoldString) + 1)))
+                        End If
+                        Entries(CurrIndex).FoldString = FoldString
+                        Entries(CurrIndex).Energy = Eng
+                    End If
+                End While
+            Finally
+                sr.Close()
+            End Try
         End If
         If SavePostScript = True Then
             Dim sr As System.IO.StreamReader
@@ -158,8 +166,11 @@ Public Class RNAFolderClass
                 CurrFileName = System.IO.Path.Combine(Dir_Temp, "RF_" & x.ToString) & "_ss.ps"
                 ' Entries without a drawing file are skipped.
                 If System.IO.File.Exists(CurrFileName) = True Then sr = New System.IO.StreamReader(CurrFileName) Else Continue For
-                Entries(x).ReadPostScript(sr.ReadToEnd())
-                sr.Close()
+                Try
+                    Entries(x).ReadPostScript(sr.ReadToEnd())
+                Finally
+                    sr.Close()
+                End Try
             Next
         End If
     End Sub
