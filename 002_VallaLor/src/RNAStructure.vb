@@ -217,6 +217,7 @@ Public Class RNAStructure
                 ' Trimming shifts every index so that the first paired base is 0. Extensions are
                 ' not updated here.
                 value = value.Trim({" "c, "."c})
+                Helices.Clear()
                 inregions = New List(Of Region)
                 outregions = New List(Of Region)
 
@@ -246,8 +247,8 @@ Public Class RNAStructure
                     Dim instart As Integer = outregions(0).Start
                     Dim inlen As Integer = outregions(0).Length
 
-                    ' Parsed helices are appended to Helices as it stands; the list is not cleared
-                    ' first.
+                    ' Parsed helices are appended to Helices, which was cleared before parsing
+                    ' began.
                     If outlen = inlen Then
                         Helices.Add(New StemRegion(outstart, outlen, instart, inlen, eStemRegion.Helix))
                         inregions.RemoveAt(inregions.Count - 1)
@@ -539,10 +540,9 @@ Public Class RNAStructure
                         End If
                         StatsArrays(prop).Add(temp)
 
-                        ' Values of 0 or less, or above 100, are left out of the histogram, so bin
-                        ' 0 always stays 0.
+                        ' Values below 0, or above 100, are left out of the histogram.
                         temp = Math.Floor(temp)
-                        If temp > 0 AndAlso temp <= VMAM_Arrays(prop).Count - 1 Then
+                        If temp >= 0 AndAlso temp <= VMAM_Arrays(prop).Count - 1 Then
                             VMAM_Arrays(prop)(temp) += 1
                         End If
                     Next
