@@ -55,6 +55,12 @@ Public Class RNAfoldStructure
 
         Sequence = MyHP.Sequence
         TempDat = RNAFoldStruct(Sequence)
+        If IsNothing(TempDat) Then
+            FoldStr = Nothing
+            CoordArr = Nothing
+            PairArr = Nothing
+            Exit Sub
+        End If
         FoldStr = TempDat(0)
         CoordArr = TempDat(1)
         PairArr = TempDat(2)
@@ -218,9 +224,17 @@ Public Class RNAfoldStructure
                 yhighDraw = Math.Round(CoordArr(1, HighNucs(i) - 1), 0)
                 g.FillEllipse(NtBrush, xhighDraw - 3, yhighDraw - 3, 6, 6)
             Next
+            Hbrush.Dispose()
         End If
 
+        g.Dispose()
+        NtPen.Dispose()
+        HighPen.Dispose()
+        NtBrush.Dispose()
+
+        Dim OldImage As Image = PictBox.Image
         PictBox.Image = StoreBitMap
+        If Not IsNothing(OldImage) Then OldImage.Dispose()
     End Sub
 
     Function RNAFold(ByVal Seq)          'Executes RNAFold using Subprocess.Writes to a text file and reads the output and returns as a string, end of string = \r\n
@@ -296,7 +310,7 @@ Public Class RNAfoldStructure
             FoldProc.WaitForExit()
 
             'Read the results
-            If Not File.Exists(FoldFileName) Then Return Nothing
+            If Not File.Exists(FoldFileName) Then Exit Try
 
             FSR = New StreamReader(FoldFileName)
             If IsArray(Seq) Then
@@ -373,6 +387,7 @@ Public Class RNAfoldStructure
         Dim PairArr
         Dim CoordStruct(,)
         Dim PairStruct(,)
+        Dim Failed As Boolean = False
 
         Try
             Dim PSString As String
@@ -420,7 +435,7 @@ Public Class RNAfoldStructure
             FoldProc.WaitForExit()
 
             'Read the results
-            If Not File.Exists(FoldFileName) Then Return Nothing
+            If Not File.Exists(FoldFileName) Then Failed = True : Exit Try
             FSR = New StreamReader(FoldFileName)
             FSR.ReadLine()
             FSR.ReadLine()
@@ -463,7 +478,7 @@ Public Class RNAfoldStructure
             Next
 
         Catch ex As Exception
-            MsgBox(ex.Message & vbCrLf & i & vbCrLf & AXYArr(i) & PairArr(i))
+            MsgBox(ex.Message & vbCrLf & i)
             Try
                 'Try to close open files
                 FSR.Close()
@@ -475,8 +490,7 @@ Public Class RNAfoldStructure
             End Try
 
             RNAFoldStruct = Nothing
-
-            Exit Function
+            Failed = True
         End Try
 
         Try
@@ -493,7 +507,7 @@ Public Class RNAfoldStructure
         End Try
 
         ' GetStructure relies on this order: fold line, coordinates, pairs.
-        RNAFoldStruct = {RNAFoldResult, CoordStruct, PairStruct}
+        If Not Failed Then RNAFoldStruct = {RNAFoldResult, CoordStruct, PairStruct}
 
     End Function
 
@@ -568,7 +582,7 @@ Public Class RNAfoldStructure
             FoldProc.WaitForExit()
 
             'Read the results
-            If Not File.Exists(FoldFileName) Then Return Nothing
+            If Not File.Exists(FoldFileName) Then Exit Try
 
             FSR = New StreamReader(FoldFileName)
             If IsArray(Seq) Then
@@ -720,7 +734,7 @@ Public Class RNAfoldStructure
             FoldProc.WaitForExit()
 
             'Read the results
-            If Not File.Exists(FoldFileName) Then Return Nothing
+            If Not File.Exists(FoldFileName) Then Exit Try
 
             FSR = New StreamReader(FoldFileName)
             If IsArray(SeqFoldStr) Then
@@ -736,7 +750,7 @@ Public Class RNAfoldStructure
                     Loop
                     LineRead = FSR.ReadLine()
                     EnergyLine = FSR.ReadLine()
-                    Energy = Val(Split(Split(EnergyLine, "(")(1), ")")(0))
+                    Energy = Val(Split(Split(EnergyLine, " (")(1), ")")(0))
                     Data(i) = Energy
                 Next
 
