@@ -310,7 +310,7 @@ NextRefHP:
             If StartPos <= 0 Then
 
                 'if Linear, False StartPos
-                If Properties.Conformation > 1 Then
+                If Properties.Conformation <> 0 Then
                     Do Until StartPos > 0
                         StartPos = StartPos + SeqLen
                     Loop
@@ -335,7 +335,7 @@ NextRefHP:
             'if Linear, False StartPos
             If StartPos > SeqLen Then
 
-                If Properties.Conformation > 1 Then
+                If Properties.Conformation <> 0 Then
                     Do While StartPos > SeqLen
                         StartPos = StartPos - SeqLen
                     Loop
@@ -485,7 +485,10 @@ NextRefHP:
 
         'Read file settings
         LineText = MIRStreamReader_Var.ReadLine 'Info line of Sequence file
-        If Split(LineText, vbTab)(0) <> ">Program Version:" Then Return Nothing
+        If Split(LineText, vbTab)(0) <> ">Program Version:" Then
+            MIRStreamReader_Var.Close()
+            Return Nothing
+        End If
 
         Do Until LineText = ">Hairpins:"
 
@@ -566,7 +569,10 @@ NextRefHP:
 
 EndLoop:
             LineText = MIRStreamReader_Var.ReadLine 'Info line of Sequence file
-            If IsNothing(LineText) Then Return Nothing
+            If IsNothing(LineText) Then
+                MIRStreamReader_Var.Close()
+                Return Nothing
+            End If
 
         Loop
 
@@ -755,58 +761,59 @@ EndLoop:
         Dim HPStr_Wind As String
         Dim ParentNumStr As String
 
-        ' Requires Hairpins to be set and each hairpin to have Windows, since both are enumerated
-        ' without a check.
-        For Each HP As Hairpin In Me.Hairpins
+        ' Requires each hairpin to have Windows, since they are enumerated without a check.
+        If Not IsNothing(Me.Hairpins) Then
+            For Each HP As Hairpin In Me.Hairpins
 
-            HPStr_Sub = ""
-            HPStr_Rep = ""
-            HPStr_Wind = ""
+                HPStr_Sub = ""
+                HPStr_Rep = ""
+                HPStr_Wind = ""
 
-            'Create Sub_HP string
-            If Not IsNothing(HP.Sub_HPs) Then
-                For Each SubHP As Hairpin In HP.Sub_HPs
-                    If HPStr_Sub <> "" Then HPStr_Sub = HPStr_Sub & ", "
-                    HPStr_Sub = HPStr_Sub & SubHP.Number
-                Next
-            End If
-
-            'Create Repeat_HP string
-            If Not IsNothing(HP.Repeat_HPs) Then
-                For Each RepHP As Hairpin In HP.Repeat_HPs
-                    If HPStr_Rep <> "" Then HPStr_Rep = HPStr_Rep & ", "
-                    HPStr_Rep = HPStr_Rep & RepHP.Number
-                Next
-            End If
-
-            'Create window string
-            For Each Wnd As Integer In HP.Windows
-                If HPStr_Wind <> "" Then HPStr_Wind = HPStr_Wind & ", "
-                HPStr_Wind = HPStr_Wind & Wnd
-            Next
-
-            'Write string
-            If HP.Number <> 0 Then
-                ' Hairpins numbered 0 are not written. Parent, repeat and sub references are
-                ' written as hairpin numbers, which the reader maps back by position, so the
-                ' numbers must match the 1-based row order.
-                If IsNothing(HP.Parent) Then
-                    ParentNumStr = ""
-                Else
-                    ParentNumStr = HP.Parent.Number
+                'Create Sub_HP string
+                If Not IsNothing(HP.Sub_HPs) Then
+                    For Each SubHP As Hairpin In HP.Sub_HPs
+                        If HPStr_Sub <> "" Then HPStr_Sub = HPStr_Sub & ", "
+                        HPStr_Sub = HPStr_Sub & SubHP.Number
+                    Next
                 End If
-                ' Start is written as StartPos_Abs, already wrapped into the sequence, and is read
-                ' back into StartPos.
-                MIRStreamWriter_Var.WriteLine(HP.Number & vbTab & HP.Name & vbTab & HPOrientToStr(HP.Orientation) _
-                                              & vbTab & HP.HPClass & vbTab & ParentNumStr & vbTab & HPStr_Rep _
-                                              & vbTab & HPStr_Sub & vbTab & HP.StartPos_Abs & vbTab & HP.Size _
-                                              & vbTab & HP.RefScore & vbTab & HP.BasScore _
-                                              & vbTab & HP.Energy & vbTab & HP.FoldString & vbTab & HPStr_Wind _
-                                              & vbTab & HP.ApexPos)
 
-            End If
+                'Create Repeat_HP string
+                If Not IsNothing(HP.Repeat_HPs) Then
+                    For Each RepHP As Hairpin In HP.Repeat_HPs
+                        If HPStr_Rep <> "" Then HPStr_Rep = HPStr_Rep & ", "
+                        HPStr_Rep = HPStr_Rep & RepHP.Number
+                    Next
+                End If
 
-        Next
+                'Create window string
+                For Each Wnd As Integer In HP.Windows
+                    If HPStr_Wind <> "" Then HPStr_Wind = HPStr_Wind & ", "
+                    HPStr_Wind = HPStr_Wind & Wnd
+                Next
+
+                'Write string
+                If HP.Number <> 0 Then
+                    ' Hairpins numbered 0 are not written. Parent, repeat and sub references are
+                    ' written as hairpin numbers, which the reader maps back by position, so the
+                    ' numbers must match the 1-based row order.
+                    If IsNothing(HP.Parent) Then
+                        ParentNumStr = ""
+                    Else
+                        ParentNumStr = HP.Parent.Number
+                    End If
+                    ' Start is written as StartPos_Abs, already wrapped into the sequence, and is read
+                    ' back into StartPos.
+                    MIRStreamWriter_Var.WriteLine(HP.Number & vbTab & HP.Name & vbTab & HPOrientToStr(HP.Orientation) _
+                                                  & vbTab & HP.HPClass & vbTab & ParentNumStr & vbTab & HPStr_Rep _
+                                                  & vbTab & HPStr_Sub & vbTab & HP.StartPos_Abs & vbTab & HP.Size _
+                                                  & vbTab & HP.RefScore & vbTab & HP.BasScore _
+                                                  & vbTab & HP.Energy & vbTab & HP.FoldString & vbTab & HPStr_Wind _
+                                                  & vbTab & HP.ApexPos)
+
+                End If
+
+            Next
+        End If
 
         MIRStreamWriter_Var.WriteLine()
 
@@ -892,7 +899,7 @@ EndLoop:
                 If HP.HPClass = "MM" OrElse HP.HPClass = "RM" Then
                     HPClass = "M"
                 ElseIf HP.HPClass = "MS" OrElse HP.HPClass = "RS" Then
-                    HPClass = "M"
+                    HPClass = "S"
                 End If
 
                 'Create Sub_HP string
@@ -1183,7 +1190,7 @@ EndLoop:
 
         Public Function GetFoldString(Optional Orientation As Byte = 0) As String
 
-            Return Mod_RNAFold.RNAFold(GetSequence())
+            Return Mod_RNAFold.RNAFold(GetSequence(Orientation))
 
         End Function
 
@@ -1608,7 +1615,7 @@ NxSub:
             End Property
 
             Function RankRel() As Integer
-                If Not IsNothing(RankAbs) AndAlso Not IsNothing(RankRelRnk_Val) Then
+                If Not IsNothing(RankAbs) AndAlso RankRelRnk_Val <> 0 Then
                     Return RankAbs + RankRelRnk_Val - 1
                 ElseIf Not IsNothing(RankAbs) Then
                     Return RankAbs
@@ -2445,10 +2452,10 @@ NxtSub:
             MinBScore = Val(SettArr(3))
             MinWinCnt = Val(SettArr(4))
 
-            ' Flags are read as numbers; any non-zero value allows the class.
-            MainHPs = Val(SettArr(5)) <> 0
-            RepHPs = Val(SettArr(6)) <> 0
-            SubHPs = Val(SettArr(7)) <> 0
+            ' Flags are read as numbers or as "True"; any non-zero value or "True" allows the class.
+            MainHPs = Val(SettArr(5)) <> 0 OrElse SettArr(5) = "True"
+            RepHPs = Val(SettArr(6)) <> 0 OrElse SettArr(6) = "True"
+            SubHPs = Val(SettArr(7)) <> 0 OrElse SettArr(7) = "True"
 
         End Sub
 
