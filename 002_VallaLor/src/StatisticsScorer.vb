@@ -156,7 +156,6 @@ Public Class StatisticsScorer
 
         new_value = CType(strvalue.Trim, StemLoopStatisticsTable)
         Settings._ReferenceTable = new_value
-        Clipboard.SetText(CType(Settings, String))
 
       ElseIf prop.PropertyType Is GetType(CategoryWeightSettingsCollection) Then
         new_value = CType(strvalue.Trim, CategoryWeightSettingsCollection)
@@ -325,6 +324,7 @@ Public Class StatisticsScorer
 
           End If
 
+          category_penalty = (1.0 - PenaltyCategoryWeights(category).Weight) + PenaltyCategoryWeights(category).Weight * category_penalty
           penalty *= category_penalty
 
         Next
