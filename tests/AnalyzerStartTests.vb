@@ -56,6 +56,33 @@ Public Class AnalyzerStartTests
             F.CMI_MoveBottom.PerformClick()
             Assert.Equal("3 2 4 1", Order())
             Assert.Equal("1 2 3 4", Numbers())
+            ' Move Up with no row selected moves nothing.
+            F.ListView1.SelectedItems.Clear()
+            F.CMI_MoveUp.PerformClick()
+            Assert.Equal("3 2 4 1", Order())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub JobOptionsCancelLeavesTheJobsStatusAndOutputFile()
+        Using F = StartAnalyzer()
+            QueueJobs(F, {"/data/a.fasta"}, Sub(J) J.Status.Value = 2)
+            Dim J0 As Job = VMA.Jobs(0)
+            Dim Other = Path.Combine(NewTempDir(), "other.mir")
+            F.ListView1.Items(0).Selected = True
+            ' In the options dialog a new output file is picked, then Cancel is pressed.
+            AnswerDialogs(Sub() F.FMI_EditFile.PerformClick(),
+                          Function(D)
+                              Dim O = TryCast(D, Form_JopOptions)
+                              If O Is Nothing Then Return TypeFileName(Other)(D)
+                              O.BeginInvoke(Sub()
+                                                O.CB_OutpFile.PerformClick()
+                                                O.CB_Cancel.PerformClick()
+                                            End Sub)
+                              Return DialogResult.None
+                          End Function)
+            Assert.Equal("/data/a.mir", J0.OutFilePath.Value)
+            Assert.Equal(2, J0.Status.Value)
         End Using
     End Sub
 

@@ -6,10 +6,13 @@ Public Class GoTests
         Using F = StartAnalyzer()
             Dim Fasta = DataFile("a.fasta"), GenBank = DataFile("b.gb")
             Dim Missing = Path.Combine(NewTempDir(), "gone.fasta")
-            QueueJobs(F, {Fasta, GenBank, Missing})
+            ' A sequence of 50 nucleotides or fewer has no window to fold, and its job still ends.
+            Dim ShortSeq = Path.Combine(NewTempDir(), "short.fasta")
+            File.WriteAllText(ShortSeq, ">short" & vbLf & New String("A"c, 40) & vbLf)
+            QueueJobs(F, {Fasta, GenBank, Missing, ShortSeq})
             RunGo(F)
 
-            Assert.Equal({"Done", "Done", "Error"}, F.ListView1.Items.Cast(Of ListViewItem).Select(Function(I) I.SubItems(1).Text))
+            Assert.Equal({"Done", "Done", "Error", "Done"}, F.ListView1.Items.Cast(Of ListViewItem).Select(Function(I) I.SubItems(1).Text))
             Assert.False(File.Exists(Path.ChangeExtension(Missing, ".mir")))
             For Each Inp In {Fasta, GenBank}
                 Dim Text = File.ReadAllText(Path.ChangeExtension(Inp, ".mir"))
