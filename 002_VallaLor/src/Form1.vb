@@ -973,7 +973,7 @@ Public Class Form1
     ''' <summary>
     ''' Shows Form_Info and, on OK, matches each line of its text box as an oligo.
     ''' </summary>
-    Public Sub aaaaa()
+    Public Sub MatchPastedOligos()
         Dim Frm As New Form_Info
         Dim Res As DialogResult
         Res = Frm.ShowDialog()
