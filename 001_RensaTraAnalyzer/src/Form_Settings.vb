@@ -46,13 +46,13 @@ Public Class Form_Settings
 
 
     Private Sub Form_Settings_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
-        Dim Tor22 As Object
+        Dim DefSett As Object
         ' Defaults are read once per load, in the order score, RHP, SHP, batch size.
-        Tor22 = Read_SetArr(SettProc_DefPath)
-        DF_ScoreMaxLen = Tor22(0)
-        DF_RepMaxLen = Tor22(1)
-        DF_SubMaxLen = Tor22(2)
-        DF_BatchSize = Tor22(3)
+        DefSett = Read_SetArr(SettProc_DefPath)
+        DF_ScoreMaxLen = DefSett(0)
+        DF_RepMaxLen = DefSett(1)
+        DF_SubMaxLen = DefSett(2)
+        DF_BatchSize = DefSett(3)
 
         ' The boxes start from the applied values, and defaults appear only through the Default
         ' button.
