@@ -90,8 +90,6 @@ Public Class Form_JopOptions
         If NewOutPath <> "" Then
             CType(MyJoblist.Item(0), Job).OutFilePath.Value = NewOutPath
         End If
-
-        Dim jl As ArrayList = MyJoblist
     End Sub
 
     Private Sub SetControls(ByVal j As Job, Optional ByVal SetStatus As Boolean = True)
