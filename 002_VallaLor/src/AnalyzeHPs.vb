@@ -8,7 +8,7 @@ Module AnalyzeHPs
     ''' </summary>
     Function FindHPs(ByVal FoldStr As String, ByVal Startpos As Integer, ByVal Endpos As Integer, Optional ByVal Internal As Boolean = True, Optional ByVal SortByStartpos As Boolean = True)
 
-        Dim StartP, EndP, auxCount, i, u, aux, StartPrev, FoldStrCropped, FoldStrLen, auxy As Object
+        Dim StartP, EndP, auxCount, i, aux, StartPrev, FoldStrCropped, FoldStrLen, auxy As Object
         Dim Bracket As Integer
         Dim auxstr, OUTPUT(,) As Object
         Dim FBs As Object
@@ -23,9 +23,6 @@ Module AnalyzeHPs
 
             Do
                 Bracket = InStr(CInt(StartP), FoldStrCropped, "(")
-                If Bracket = 11 Then
-                    u = 5
-                End If
 
                 If Bracket = 0 Then Exit Function
 
@@ -161,7 +158,7 @@ Module AnalyzeHPs
     ''' </summary>
     Function FindHPs2(ByVal FoldStr As String, ByVal Startpos As Integer, ByVal Endpos As Integer, Optional ByVal Internal As Boolean = True, Optional ByVal SortByStartpos As Boolean = True) As Object
 
-        Dim StartP, EndP, auxCount, auxCount2, i, u, aux, StartPrev, FoldStrCropped, FoldStrLen, auxy As Object
+        Dim StartP, EndP, auxCount, auxCount2, i, aux, StartPrev, FoldStrCropped, FoldStrLen, auxy As Object
         Dim Bracket As Integer
         Dim auxstr, OUTPUT(,), AUXOUTPUT As Object
 
@@ -248,9 +245,6 @@ Module AnalyzeHPs
         If Internal Then
             Do
                 Bracket = InStr(CInt(StartP), FoldStrCropped, "(")
-                If Bracket = 11 Then
-                    u = 5
-                End If
 
                 If Bracket = 0 Then Exit Function
 
