@@ -95,7 +95,8 @@ Module Mod_ArrayOps
     End Function
 
     Function Arr_StngToIntArr(ByVal InpStrArr() As Object)
-        Dim TmpIntArr(UBound(InpStrArr)) As Integer
+        ' An Object array holding Integers, so the sort routines can take it as their key array.
+        Dim TmpIntArr(UBound(InpStrArr)) As Object
         Try
             For i As Integer = 0 To UBound(InpStrArr)
                 ' Val reads only a leading number, so "12abc" becomes 12 and text without one
@@ -134,7 +135,7 @@ Module Mod_ArrayOps
                 End If
 
                 If CBool(SortNum) Then
-                    TmpSortArr = Array.ConvertAll(CType(Arr_StngToIntArr(TmpSortArr), Integer()), Function(x) CObj(x))
+                    TmpSortArr = Arr_StngToIntArr(TmpSortArr)
                 End If
 
                 If IsNothing(SortRangeStart) Then SortRangeStart = 0
@@ -175,7 +176,7 @@ Module Mod_ArrayOps
                     Next
 
                     If CBool(SortNum) Then
-                        TmpSortArr = Array.ConvertAll(CType(Arr_StngToIntArr(TmpSortArr), Integer()), Function(x) CObj(x))
+                        TmpSortArr = Arr_StngToIntArr(TmpSortArr)
                     End If
 
                     If IsNothing(SortRangeStart) Then SortRangeStart = 0
@@ -291,7 +292,7 @@ Module Mod_ArrayOps
             End If
 
             If CBool(SortNum) Then
-                TmpSortArr = Array.ConvertAll(CType(Arr_StngToIntArr(TmpSortArr), Integer()), Function(x) CObj(x))
+                TmpSortArr = Arr_StngToIntArr(TmpSortArr)
             End If
 
             Dim TmpArr(3, UBound(TmpSortArr)) As Object
