@@ -390,7 +390,6 @@ Module Mod_GenBankFile
             OutFile.Close()
 
             IO.File.Copy(tmpFile, FilePath, True)
-            IO.File.Delete(tmpFile)
         Finally
             If Not IsNothing(SR) Then SR.Close()
             OutFile.Close()
