@@ -144,6 +144,15 @@ Public Class MicroarrayTests
             Imp.NumericUpDown_HeaderLine.Value = 2
             Assert.Equal({"ID", "Ch A", "Ch B"}, Imp.CheckedListBox_Identifiers.Items.Cast(Of String))
         End Using
+        ' A file of exactly one page: Read More Lines finds nothing more and keeps the header line.
+        File.AppendAllLines(Res, Enumerable.Repeat("x" & vbTab & "1" & vbTab & "2", 498))
+        Using Imp As New Form_ArrayImport With {.ResultsFile = Res}
+            Imp.Show()
+            Imp.NumericUpDown_HeaderLine.Value = 2
+            Imp.Button_NextLines.PerformClick()
+            Imp.Button_Next.PerformClick()
+            Assert.Equal(2, Imp.HeaderLine)
+        End Using
         ' Columns that are not GenePix-named are not picked, so Go waits for the user's choices.
         Using Rd As New Form_ArrayRead With {.ResultsFile = Res, .ID_Names = {"ID", "Ch A", "Ch B"}, .ID_Indices = {0, 1, 2}}
             Rd.Show()

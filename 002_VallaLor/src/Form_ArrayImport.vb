@@ -175,7 +175,10 @@ Public Class Form_ArrayImport
             Me.DataGridView1.Columns(0).HeaderText = "#"
 
         Else
+            ' No line follows the offset, so the page and header shown stay as they are.
             Button_NextLines.Enabled = False
+            StreamRdr.Close()
+            Exit Sub
         End If
 
         StreamRdr.Close()
