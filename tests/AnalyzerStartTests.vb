@@ -64,7 +64,7 @@ Public Class AnalyzerStartTests
     End Sub
 
     <Fact>
-    Public Sub JobOptionsCancelLeavesTheJobsStatusAndOutputFile()
+    Public Sub JobOptionsCancelLeavesTheJobAndOkStoresTheTypedCriteria()
         Using F = StartAnalyzer()
             QueueJobs(F, {"/data/a.fasta"}, Sub(J) J.Status.Value = 2)
             Dim J0 As Job = VMA.Jobs(0)
@@ -83,6 +83,18 @@ Public Class AnalyzerStartTests
                           End Function)
             Assert.Equal("/data/a.mir", J0.OutFilePath.Value)
             Assert.Equal(2, J0.Status.Value)
+            ' Typed a key at a time, a score keeps its leading zero and a size its decimal point.
+            AnswerDialogs(Sub() F.FMI_EditFile.PerformClick(),
+                          Function(D)
+                              Dim O = DirectCast(D, Form_JopOptions)
+                              O.ComboBox_RScore.Text = "" : O.ComboBox_SizeMax.Text = ""
+                              For Each C In "0.5" : O.ComboBox_RScore.Text &= C : Next
+                              For Each C In "60.5" : O.ComboBox_SizeMax.Text &= C : Next
+                              O.BeginInvoke(New MethodInvoker(AddressOf O.CB_Ok.PerformClick))
+                              Return DialogResult.None
+                          End Function)
+            Assert.Equal(0.5, CDbl(J0.MinRScore.Value))
+            Assert.Equal(60.5, CDbl(J0.MaxHPSize.Value))
         End Using
     End Sub
 

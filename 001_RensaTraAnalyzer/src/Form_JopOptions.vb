@@ -129,6 +129,8 @@ Public Class Form_JopOptions
             ComboBox_RScore.Text = CStr(j.MinRScore.Value)
         Else : ComboBox_RScore.SelectedIndex = 0
         End If
+        ' Typed text is checked when the box is left, so a value set here is checked at once.
+        CheckAllTextComboBoxes()
 
     End Sub
 
@@ -275,7 +277,7 @@ Public Class Form_JopOptions
         CheckTextComboBox(sender)
     End Sub
 
-    Private Sub ComboBox_SizeMin_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ComboBox_SizeMin.TextChanged
+    Private Sub ComboBox_SizeMin_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles ComboBox_SizeMin.Validating
         CheckTextComboBox(sender)
     End Sub
 
@@ -283,7 +285,7 @@ Public Class Form_JopOptions
         CheckTextComboBox(sender)
     End Sub
 
-    Private Sub ComboBox_RScore_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ComboBox_RScore.TextChanged
+    Private Sub ComboBox_RScore_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles ComboBox_RScore.Validating
         CheckTextComboBox(sender)
     End Sub
 
@@ -291,7 +293,7 @@ Public Class Form_JopOptions
         CheckTextComboBox(sender)
     End Sub
 
-    Private Sub ComboBox_SizeMax_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ComboBox_SizeMax.TextChanged
+    Private Sub ComboBox_SizeMax_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles ComboBox_SizeMax.Validating
         CheckTextComboBox(sender)
     End Sub
 
